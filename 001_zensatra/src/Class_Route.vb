@@ -523,10 +523,10 @@ Public Class Class_Route
                     TSI = Math.Atan2(PointBefore.Y - PointAfter.Y, PointBefore.X - PointAfter.X)
                     ' Teta is used as the interior angle between the two legs at the intersection
                     ' point.
-                    Teta = Math.PI - Math.Abs(TSA - TSI)
+                    Teta = Math.PI - Math.Abs(EMath.AngleFit2pi(TSA - TSI, False))
                     ' The sign of the raw angle difference decides the bend: a negative difference
                     ' marks a left bend.
-                    If TSA - TSI < 0.0R Then
+                    If EMath.AngleFit2pi(TSA - TSI, False) < 0.0R Then
                         Direction = True
                     Else
                         Direction = False
@@ -764,7 +764,7 @@ Public Class Class_Route
                 ' data-point-to-foot. Negative means left, as documented above.
                 Az1 = Math.Atan2(SAY - TempY, SAX - TempT)
                 Az2 = Math.Atan2(Results(I).Y - DataPointY, Results(I).X - DataPointX)
-                If Az2 - Az1 > 0.0R Then
+                If EMath.AngleFit2pi(Az2 - Az1, False) > 0.0R Then
                     Results(I).DCC = -TSC
                 Else
                     Results(I).DCC = TSC

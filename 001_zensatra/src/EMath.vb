@@ -17,11 +17,12 @@ Public Module EMath
     End Function
 
     ''' <summary>
-    ''' Brings an angle into [0, 2π) when ZeroTo2pi is True.
+    ''' Brings an angle into [0, 2π) when ZeroTo2pi is True, into (−π, π] when it is False.
     ''' </summary>
     Public Function AngleFit2pi(ByVal Angle As Double, ByVal ZeroTo2pi As Boolean) As Double
         Dim Fit As Double = Math.IEEERemainder(Angle, 2.0R * Math.PI)
-        If Fit < 0.0R Then Fit += 2.0R * Math.PI
+        If ZeroTo2pi And Fit < 0.0R Then Fit += 2.0R * Math.PI
+        If Not ZeroTo2pi And Fit <= -Math.PI Then Fit += 2.0R * Math.PI
         Return Fit
     End Function
 

@@ -1,0 +1,41 @@
+Public Class RouteTests
+
+    Private Shared Function LoadRoute(ParamArray Lines() As String) As Class_Route
+        Dim FileName As String = Path.GetTempFileName()
+        File.WriteAllLines(FileName, Lines)
+        Return New Class_Route(FileName)
+    End Function
+
+    Private Shared Sub AssertProjection(Route As Class_Route, X As Double, Y As Double, ExpectedKP As Double, ExpectedDCC As Double)
+        Dim Foot As Point3D, Data As Point3D, KP, DCC As Double
+        Data.X = X : Data.Y = Y
+        Assert.True(Route.ProjectPointOnRoute(Data, Foot, KP, DCC))
+        Assert.Equal(ExpectedKP, KP, 3)
+        Assert.Equal(ExpectedDCC, DCC, 3)
+    End Sub
+
+    <Fact>
+    Public Sub IntersectionRowBuildsLeftArcBetweenTangentPoints()
+        Dim Route = LoadRoute("P,0,0", "I,100,0,50", "P,100,100")
+        Assert.True(Route.IsRouteLoaded)
+        Assert.Equal(3, Route.SegmentCount)
+        Dim S() As RouteSegment = Route.Segments
+        Assert.Equal(50, S(0).EndPoint.X, 3) : Assert.Equal(0, S(0).EndPoint.Y, 3)
+        Assert.False(S(1).IsLine)
+        Assert.True(S(1).IsBendLeft)
+        Assert.Equal(50, S(1).CenterPoint.X, 3) : Assert.Equal(50, S(1).CenterPoint.Y, 3)
+        Assert.Equal(100, S(1).EndPoint.X, 3) : Assert.Equal(50, S(1).EndPoint.Y, 3)
+        Assert.Equal(100 + 25 * Math.PI, Route.Lenght, 3)
+    End Sub
+
+    <Fact>
+    Public Sub ProjectionSignsLeftNegativeRightPositive()
+        Dim Route = LoadRoute("P,0,0", "P,100,0", "A,100,L", "P,200,100", "P,200,300")
+        AssertProjection(Route, 50, 10, 50, -10)
+        AssertProjection(Route, 50, -10, 50, 10)
+        AssertProjection(Route, 210, 200, 357.08, 10)
+        AssertProjection(Route, -20, 5, -20, -5)
+        AssertProjection(Route, 150, 20, 155.86, -5.66)
+    End Sub
+
+End Class
