@@ -1,9 +1,15 @@
 Public Class RouteTests
 
     Private Shared Function LoadRoute(ParamArray Lines() As String) As Class_Route
-        Dim FileName As String = Path.GetTempFileName()
+        Dim FileName As String = NewTempPath(".txt")
         File.WriteAllLines(FileName, Lines)
-        Return New Class_Route(FileName)
+        Dim Route As New Class_Route(FileName)
+        File.Delete(FileName)
+        Return Route
+    End Function
+
+    Private Shared Function BendRoute() As Class_Route
+        Return LoadRoute("P,0,0", "P,100,0", "A,100,L", "P,200,100", "P,200,300")
     End Function
 
     Private Shared Sub AssertProjection(Route As Class_Route, X As Double, Y As Double, ExpectedKP As Double, ExpectedDCC As Double)
@@ -30,12 +36,40 @@ Public Class RouteTests
 
     <Fact>
     Public Sub ProjectionSignsLeftNegativeRightPositive()
-        Dim Route = LoadRoute("P,0,0", "P,100,0", "A,100,L", "P,200,100", "P,200,300")
+        Dim Route = BendRoute()
         AssertProjection(Route, 50, 10, 50, -10)
         AssertProjection(Route, 50, -10, 50, 10)
         AssertProjection(Route, 210, 200, 357.08, 10)
         AssertProjection(Route, -20, 5, -20, -5)
         AssertProjection(Route, 150, 20, 155.86, -5.66)
+    End Sub
+
+    <Fact>
+    Public Sub ReverseRouteRunsFromTheEndWithBendsTurned()
+        Dim Route = BendRoute()
+        Assert.True(Route.ReverseRoute())
+        Dim S() As RouteSegment = Route.Segments
+        Assert.Equal(200.0, S(0).StartPoint.X)
+        Assert.Equal(300.0, S(0).StartPoint.Y)
+        Assert.False(S(1).IsBendLeft)
+        Assert.Equal(0.0, S(2).EndPoint.X)
+    End Sub
+
+    <Fact>
+    Public Sub RouteSavedToMemoryLoadsBackWithTheSameLength()
+        Dim Route = BendRoute()
+        Dim Memory As New MemoryStream()
+        Assert.True(Route.SaveToMemory(Memory))
+        Memory.Position = 0
+        Dim Copy As New Class_Route(Memory)
+        Assert.True(Copy.IsRouteLoaded)
+        Assert.Equal(3, Copy.SegmentCount)
+        Assert.Equal(Route.Lenght, Copy.Lenght, 6)
+    End Sub
+
+    <Fact>
+    Public Sub RouteFileNotStartingWithAPointIsNotLoaded()
+        Assert.False(LoadRoute("A,100,L", "P,200,100").IsRouteLoaded)
     End Sub
 
 End Class
