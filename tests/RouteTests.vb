@@ -45,6 +45,20 @@ Public Class RouteTests
     End Sub
 
     <Fact>
+    Public Sub ArcProjectionAcrossTheSeamAndBeyondTheRouteEnds()
+        Dim Seam = LoadRoute("P,0,0", "P,0,100", "A,100,R", "P,100,200", "P,300,200")
+        AssertProjection(Seam, 50, 150, 178.54, 29.289)
+        Dim SingleArc = LoadRoute("P,0,0", "A,120,L", "P,-150,-150")
+        AssertProjection(SingleArc, -146, -65, 173.708, 1.327)
+        Dim LeftArc = LoadRoute("P,0,0", "A,100,L", "P,100,100")
+        AssertProjection(LeftArc, -20, 5, -20, -5)
+        AssertProjection(LeftArc, 105, 120, 177.08, 5)
+        Dim RightArc = LoadRoute("P,0,0", "A,100,R", "P,100,-100")
+        AssertProjection(RightArc, -20, -5, -20, 5)
+        AssertProjection(RightArc, 95, -120, 177.08, 5)
+    End Sub
+
+    <Fact>
     Public Sub ReverseRouteRunsFromTheEndWithBendsTurned()
         Dim Route = BendRoute()
         Assert.True(Route.ReverseRoute())

@@ -524,8 +524,8 @@ Public Class Class_Route
                     ' Teta is used as the interior angle between the two legs at the intersection
                     ' point.
                     Teta = Math.PI - Math.Abs(EMath.AngleFit2pi(TSA - TSI, False))
-                    ' The sign of the raw angle difference decides the bend: a negative difference
-                    ' marks a left bend.
+                    ' The sign of the folded angle difference decides the bend: a negative
+                    ' difference marks a left bend.
                     If EMath.AngleFit2pi(TSA - TSI, False) < 0.0R Then
                         Direction = True
                     Else
@@ -686,7 +686,7 @@ Public Class Class_Route
         Dim TangentPoint As Point3D
 
         ' Absolute tolerance, in radians, for the angle-sum test on arcs.
-        Const Zero As Double = 0.00000000000000088817841970012523233890533447266
+        Const Zero As Double = 0.000000001
         ' Tolerance, in coordinate units, for the distance-sum test on lines.
         SegMult = 0.000001
         Dim I As Integer
@@ -785,9 +785,9 @@ Public Class Class_Route
                 PointSB = Math.Atan2(DataPointY - CenterY, DataPointX - CenterX)
 
                 '' dimostrazioni di presenza dell'angolo sull'arco
-                TsaCC = SA - oSB
-                TsbTsa = PointSB - oSB
-                SBD = PointSB - SA
+                TsaCC = EMath.AngleFit2pi(SA - oSB, False)
+                TsbTsa = EMath.AngleFit2pi(PointSB - oSB, False)
+                SBD = EMath.AngleFit2pi(PointSB - SA, False)
                 ' This is the additive test used for lines, applied to angles about the centre.
                 ' The data point is within the sweep when its angles to start and end add up to
                 ' the sweep: start 0, end 1.0 and point 0.4 give 0.4 + 0.6 = 1.0.
@@ -813,7 +813,7 @@ Public Class Class_Route
                         Results(I).Y = polarBX.Y
                     End If
                     'fissare il KP del BX, Il KP del BX = KP first arc (SAX-BX) + KP dell'angolo
-                    Results(I).KP = Seg(I).StartPoint.FKP + RightLeft * Math.Abs(PointSB - oSB)
+                    Results(I).KP = Seg(I).StartPoint.FKP + RightLeft * Math.Abs(TsbTsa)
 
                     'vedere se il punto è Right Or Left dell'arco 
                     Results(I).DCC = EMath.Distance(Results(I).X, Results(I).Y, DataPointX, DataPointY)
@@ -830,7 +830,7 @@ Public Class Class_Route
                         End If
                     End If
                     Results(I).OnSegment = PointPosition.Between
-                ElseIf TsbTsa >= 0 And SBD >= 0 Then
+                ElseIf TsbTsa <= 0 And SBD <= 0 Then
 
                     ' Outside the sweep, the bend direction decides which end the point lies
                     ' beyond. Only the first segment (before its start) and the last (after its
@@ -848,10 +848,10 @@ Public Class Class_Route
                             'first segment must find his 90 degree tangent Line
                             'Find the segments Az of the extrapolated line
 
-                            TangentPoint = EMath.RangeBearing(SAX, SAY, 1000.0R, EMath.AngleFit2pi(oSB + Math.PI / 2.0R, True), True)
+                            TangentPoint = EMath.RangeBearing(SAX, SAY, 1000.0R, EMath.AngleFit2pi(oSB - Math.PI / 2.0R, True), True)
                             SBC = Math.Atan2(SAY - TangentPoint.Y, SAX - TangentPoint.X)
                             PointCX = Math.Atan2(DataPointY - TangentPoint.Y, DataPointX - TangentPoint.X)
-                            SBD = PointCX - SBC
+                            SBD = EMath.AngleFit2pi(PointCX - SBC, False)
                             AreaResult = ((SAY - TangentPoint.Y) * (DataPointX - TangentPoint.X) - (SAX - TangentPoint.X) * (DataPointY - TangentPoint.Y)) / ((SAY - TangentPoint.Y) ^ 2 + (SAX - TangentPoint.X) ^ 2)
                             Results(I).X = DataPointX - AreaResult * (SAY - TangentPoint.Y)
                             Results(I).Y = DataPointY + AreaResult * (SAX - TangentPoint.X)
@@ -872,14 +872,14 @@ Public Class Class_Route
                             'Point on the line perpendicular to the last point of a 
                             'RIGHT Bend, the projections of this point falls within this segment
 
-                            TangentPoint = EMath.RangeBearing(TempT, TempY, 1000.0R, EMath.AngleFit2pi(SA + Math.PI / 2.0R, True), True)
+                            TangentPoint = EMath.RangeBearing(TempT, TempY, 1000.0R, EMath.AngleFit2pi(SA - Math.PI / 2.0R, True), True)
                             SBC = Math.Atan2(TangentPoint.Y - TempY, TangentPoint.X - TempT)
                             PointCX = Math.Atan2(DataPointY - TempY, DataPointX - TempT)
-                            SBD = PointCX - SBC
+                            SBD = EMath.AngleFit2pi(PointCX - SBC, False)
                             AreaResult = ((TangentPoint.Y - TempY) * (DataPointX - TempT) - (TangentPoint.X - TempT) * (DataPointY - TempY)) / ((TangentPoint.Y - TempY) ^ 2 + (TangentPoint.X - TempT) ^ 2)
                             Results(I).X = DataPointX - AreaResult * (TangentPoint.Y - TempY)
                             Results(I).Y = DataPointY + AreaResult * (TangentPoint.X - TempT)
-                            Results(I).KP = -EMath.Distance(TempT, TempY, Results(I).X, Results(I).Y)
+                            Results(I).KP = Seg(I).EndPoint.FKP + EMath.Distance(TempT, TempY, Results(I).X, Results(I).Y)
                             Results(I).DCC = EMath.Distance(Results(I).X, Results(I).Y, DataPointX, DataPointY)
                             If SBD > 0 Then Results(I).DCC = -Results(I).DCC
                             Results(I).OnSegment = PointPosition.Between
@@ -887,7 +887,7 @@ Public Class Class_Route
                         End If
                     End If
 
-                ElseIf TsbTsa <= 0 And SBD <= 0 Then
+                ElseIf TsbTsa >= 0 And SBD >= 0 Then
                     If Seg(I).IsBendLeft Then
                         'After the END of this Cord Arc Segment
                         Results(I).OnSegment = PointPosition.After
@@ -897,11 +897,11 @@ Public Class Class_Route
                             TangentPoint = EMath.RangeBearing(TempT, TempY, 1000.0R, EMath.AngleFit2pi(SA + Math.PI / 2.0R, True), True)
                             SBC = Math.Atan2(TangentPoint.Y - TempY, TangentPoint.X - TempT)
                             PointCX = Math.Atan2(DataPointY - TempY, DataPointX - TempT)
-                            SBD = PointCX - SBC
+                            SBD = EMath.AngleFit2pi(PointCX - SBC, False)
                             AreaResult = ((TangentPoint.Y - TempY) * (DataPointX - TempT) - (TangentPoint.X - TempT) * (DataPointY - TempY)) / ((TangentPoint.Y - TempY) ^ 2 + (TangentPoint.X - TempT) ^ 2)
                             Results(I).X = DataPointX - AreaResult * (TangentPoint.Y - TempY)
                             Results(I).Y = DataPointY + AreaResult * (TangentPoint.X - TempT)
-                            Results(I).KP = -EMath.Distance(TempT, TempY, Results(I).X, Results(I).Y)
+                            Results(I).KP = Seg(I).EndPoint.FKP + EMath.Distance(TempT, TempY, Results(I).X, Results(I).Y)
                             Results(I).DCC = EMath.Distance(Results(I).X, Results(I).Y, DataPointX, DataPointY)
 
                             If SBD > 0 Then Results(I).DCC = -Results(I).DCC
@@ -921,7 +921,7 @@ Public Class Class_Route
                             TangentPoint = EMath.RangeBearing(SAX, SAY, 1000.0R, EMath.AngleFit2pi(oSB + Math.PI / 2.0R, True), True)
                             SBC = Math.Atan2(SAY - TangentPoint.Y, SAX - TangentPoint.X)
                             PointCX = Math.Atan2(DataPointY - TangentPoint.Y, DataPointX - TangentPoint.X)
-                            SBD = PointCX - SBC
+                            SBD = EMath.AngleFit2pi(PointCX - SBC, False)
                             AreaResult = ((SAY - TangentPoint.Y) * (DataPointX - TangentPoint.X) - (SAX - TangentPoint.X) * (DataPointY - TangentPoint.Y)) / ((SAY - TangentPoint.Y) ^ 2 + (SAX - TangentPoint.X) ^ 2)
                             Results(I).X = DataPointX - AreaResult * (SAY - TangentPoint.Y)
                             Results(I).Y = DataPointY + AreaResult * (SAX - TangentPoint.X)
