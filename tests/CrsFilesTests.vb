@@ -65,6 +65,13 @@ Public Class CrsFilesTests
         Assert.Equal("D_Test", Conv.DatumName)
         Assert.Equal(298.257222101, Ell.InvFlattening)
 
+        Dim Badekas = DatumShift.SetConversion(1, 2, 3, 4 * OneSecond, 0, 0, 5, 4000000, 500000, 4900000, "MBD")
+        Assert.True(CrsFiles.SaveEsriPrj(FileName, New Ellipsoid(7022), Projection.SetUTM(33, True), Badekas))
+        Assert.DoesNotContain("TOWGS84", File.ReadAllText(FileName))
+        Assert.True(CrsFiles.LoadEsriPrj(FileName, Ell, Proj, Conv))
+        Assert.Equal(0.0, Conv.DeltaX)
+        Assert.Equal("MBD", Conv.DatumName)
+
         File.WriteAllText(FileName, "PROJCS[""Albers"",PROJECTION[""Albers_Conic_Equal_Area""]]")
         Assert.False(CrsFiles.LoadEsriPrj(FileName, Ell, Proj, Conv))
         File.Delete(FileName)

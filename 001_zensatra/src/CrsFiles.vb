@@ -848,7 +848,7 @@ ByRef Ellipsoid As zensatra.Ellipsoid, ByRef Projection As zensatra.Projection, 
     strprj = strprj & If(Ellipsoid.ID = 9999, "]", ",AUTHORITY[" & Chr(34) & "EPSG" & Chr(34) & "," & Chr(34) & Ellipsoid.ID & Chr(34) & "]]")
     ' TOWGS84 holds seven values and has no place for a reference point, so MB10p writes none.
     ' Rotations go out in arc-seconds and the scale in ppm, the units LoadEsriPrj reads.
-    If ConversionParam.Method <> "MB10p" Then
+    If ConversionParam.ShortMethod <> "MB10p" Then
       strprj = strprj & "," & "TOWGS84[" & ConversionParam.DeltaX & "," & ConversionParam.DeltaY & "," & ConversionParam.DeltaZ
       strprj = strprj & "," & ConversionParam.RotationXsec & "," & ConversionParam.RotationYsec & "," & ConversionParam.RotationZsec
       ' The two brackets close TOWGS84 and DATUM; the Else branch closes DATUM only.
