@@ -38,11 +38,16 @@ Public Class DialogTests
     Public Sub ShiftDialogKeepsPositionVectorValues()
         Dim OneSecond As Double = EMath.DegRad(1.0 / 3600.0)
         Dim Dialog As New frmConvParam(DatumShift.SetConversion(-87, -98, -121, OneSecond, 0, 0, 1.5, True, "ED50"))
-        Dim Result = ShowAndAct(Dialog, Sub() Dialog.OK_Button.PerformClick())
+        Dim Result = ShowAndAct(Dialog, Sub()
+                                            Dialog.TbDatumName.Focus()
+                                            Dialog.TbDatumName.Text = "ED50 Europe"
+                                            Dialog.OK_Button.Focus()
+                                            Dialog.OK_Button.PerformClick()
+                                        End Sub)
         Assert.Equal(DialogResult.OK, Result)
         Dim Shift As DatumShift = Dialog.SelectedToWgs84
         Assert.Equal("PV7p", Shift.ShortMethod)
-        Assert.Equal("ED50", Shift.DatumName)
+        Assert.Equal("ED50 Europe", Shift.DatumName)
         Assert.Equal(-98.0, Shift.DeltaY)
         Assert.Equal(1.0, Shift.RotationXsec, 6)
         Assert.Equal(1.5, Shift.ScaleFactorPPM)

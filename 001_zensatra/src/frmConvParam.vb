@@ -97,7 +97,7 @@ Public Class frmConvParam
     ''' DeltaX of 0.123456 becomes 0.1235. CDbl follows the current culture and raises an exception
     ''' on empty or non-numeric text.
     ''' </summary>
-    Private Sub ConvParam_Changed() Handles tbDX.LostFocus, tbDY.LostFocus, tbDZ.LostFocus, tbRX.LostFocus, tbRY.LostFocus, tbRZ.LostFocus, tbDS.LostFocus, tbXP.LostFocus, tbYP.LostFocus, tbZP.LostFocus
+    Private Sub ConvParam_Changed() Handles tbDX.LostFocus, tbDY.LostFocus, tbDZ.LostFocus, tbRX.LostFocus, tbRY.LostFocus, tbRZ.LostFocus, tbDS.LostFocus, tbXP.LostFocus, tbYP.LostFocus, tbZP.LostFocus, TbDatumName.LostFocus
         Dim dx, dy, dz, rx, ry, rz, ds, xp, yp, zp As Double
         dx = CDbl(tbDX.Text)
         dy = CDbl(tbDY.Text)

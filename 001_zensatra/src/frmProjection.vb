@@ -57,7 +57,7 @@ Public Class frmProjection
     ''' six boxes hold. Values are read by row, so the previous method's values fill the same rows
     ''' of the new method.
     ''' </summary>
-    Private Sub tbParam_LostFocus(sender As Object, e As EventArgs) Handles tbParam1.LostFocus, tbParam2.LostFocus, tbParam3.LostFocus, tbParam4.LostFocus, tbParam5.LostFocus, tbParam6.LostFocus, cbProjMethod.SelectedIndexChanged
+    Private Sub tbParam_LostFocus(sender As Object, e As EventArgs) Handles tbParam1.LostFocus, tbParam2.LostFocus, tbParam3.LostFocus, tbParam4.LostFocus, tbParam5.LostFocus, tbParam6.LostFocus, TbProjName.LostFocus, cbProjMethod.SelectedIndexChanged
         Dim ParamVal1 As Double
         Try
             ' CDbl parses with the current culture; text that will not parse, including an empty
