@@ -67,23 +67,36 @@ Public Class RouteTests
         Assert.Equal(300.0, S(0).StartPoint.Y)
         Assert.False(S(1).IsBendLeft)
         Assert.Equal(0.0, S(2).EndPoint.X)
+        Assert.Equal(0.0, S(0).StartPoint.FKP)
+        Assert.Equal(200.0, S(0).EndPoint.FKP, 6)
+        Assert.Equal(300 + 50 * Math.PI, Route.Lenght, 6)
+        Assert.Equal(Route.Lenght, S(0).StartPoint.RKP, 6)
+        AssertProjection(Route, 210, 250, 50, -10)
     End Sub
 
     <Fact>
     Public Sub RouteSavedToMemoryLoadsBackWithTheSameLength()
-        Dim Route = BendRoute()
+        Dim Route = LoadRoute("P,0.5,0", "P,100,0", "A,100,L", "P,200,100")
         Dim Memory As New MemoryStream()
-        Assert.True(Route.SaveToMemory(Memory))
+        WithCulture("de-DE", Sub() Assert.True(Route.SaveToMemory(Memory)))
         Memory.Position = 0
         Dim Copy As New Class_Route(Memory)
         Assert.True(Copy.IsRouteLoaded)
-        Assert.Equal(3, Copy.SegmentCount)
+        Assert.Equal(2, Copy.SegmentCount)
         Assert.Equal(Route.Lenght, Copy.Lenght, 6)
     End Sub
 
     <Fact>
     Public Sub RouteFileNotStartingWithAPointIsNotLoaded()
         Assert.False(LoadRoute("A,100,L", "P,200,100").IsRouteLoaded)
+    End Sub
+
+    <Fact>
+    Public Sub RouteFileEndingInABlankOrRepeatedLineLoads()
+        Dim Blank = LoadRoute("P,0,0", "P,100,0", "", "P,200,0")
+        Assert.True(Blank.IsRouteLoaded)
+        Assert.Equal(100.0, Blank.Lenght)
+        Assert.True(LoadRoute("P,0,0", "P,100,0", "P,100,0").IsRouteLoaded)
     End Sub
 
 End Class

@@ -164,6 +164,7 @@ Public Class Class_Route
         ' The whole file is read through the StreamReader's encoding detection and re-encoded as
         ' UTF-8 in memory, so the parse loop reads from memory.
         Buffer = UTF8.GetBytes(Str.ReadToEnd())
+        Str.Close()
         MS = New System.IO.MemoryStream(Buffer.Length)
         MS.Write(Buffer, 0, Buffer.Length)
         MS.Position = 0
@@ -219,6 +220,9 @@ Public Class Class_Route
                 Else
                     NewLine = CurrLine
                 End If
+                ' A blank line, or the end of the file reached while dropping repeats, ends the
+                ' route.
+                If CurrLine = "" Then Exit Do
                 I += 1
                 ' ReDim Preserve can only resize the last dimension, so rows grow along the second
                 ' index and fields sit in the first.
@@ -281,6 +285,7 @@ Public Class Class_Route
                 Else
                     NewLine = CurLine
                 End If
+                If CurLine = "" Then Exit Do
                 LineCount += 1
                 ReDim Preserve RouteArray(3, LineCount)
                 ArrayLine = Split(CurLine, ",")
@@ -394,7 +399,7 @@ Public Class Class_Route
         End If
         For I = 1 To NumPoints - 1
             If UCase(RouteArray(0, I)) = "A" Then
-                If UCase(RouteArray(0, I + 1)) <> "P" And UCase(RouteArray(0, I - 1)) <> "P" Then
+                If UCase(RouteArray(0, I + 1)) <> "P" Or UCase(RouteArray(0, I - 1)) <> "P" Then
                     Return False
                 End If
             End If
@@ -1011,6 +1016,11 @@ Public Class Class_Route
                     Reversed(I).EndPoint = Seg(SegmentCount - I - 1).StartPoint
                     Reversed(I).CenterPoint = Seg(SegmentCount - I - 1).CenterPoint
                     Reversed(I).Ipoint = Seg(SegmentCount - I - 1).Ipoint
+                    ' Chainage now runs from the old end, so each point's new FKP is its old RKP.
+                    Reversed(I).StartPoint.FKP = Reversed(I).StartPoint.RKP
+                    Reversed(I).EndPoint.FKP = Reversed(I).EndPoint.RKP
+                    Reversed(I).CenterPoint.FKP = Reversed(I).CenterPoint.RKP
+                    Reversed(I).Ipoint.FKP = Reversed(I).Ipoint.RKP
                     Reversed(I).Length = Seg(SegmentCount - I - 1).Length
                     Reversed(I).Radious = Seg(SegmentCount - I - 1).Radious
                     Reversed(I).IsLine = Seg(SegmentCount - I - 1).IsLine
@@ -1021,6 +1031,7 @@ Public Class Class_Route
                 For I = 0 To SegmentCount - 1
                     Seg(I) = Reversed(I)
                 Next
+                Me.FillRevKP()
                 Return True
             Catch ex As Exception
                 Return False
@@ -1031,6 +1042,8 @@ Public Class Class_Route
     End Function
     Public Function SaveToMemory(ByRef MemoryRoute As System.IO.MemoryStream) As Boolean
         Dim newline As String
+        ' Numbers are written with '.' as decimal separator, as the constructors read them.
+        Dim Provider As Globalization.NumberFormatInfo = Globalization.NumberFormatInfo.InvariantInfo
         ' The writer is flushed but not disposed, so MemoryRoute stays open, with its Position
         ' left after the last line written.
         Dim StWriter As New System.IO.StreamWriter(MemoryRoute)
@@ -1039,16 +1052,16 @@ Public Class Class_Route
             Dim IndexSeg As Integer
             Try
                 ' The first point is written once, and each segment then adds its end point.
-                newline = "P," & Seg(0).StartPoint.X & "," & Seg(0).StartPoint.Y
+                newline = "P," & Seg(0).StartPoint.X.ToString("R", Provider) & "," & Seg(0).StartPoint.Y.ToString("R", Provider)
                 StWriter.WriteLine(newline)
                 For IndexSeg = 0 To Seg.Count - 1
                     If Seg(IndexSeg).IsLine Then
-                        newline = "P," & Seg(IndexSeg).EndPoint.X & "," & Seg(IndexSeg).EndPoint.Y
+                        newline = "P," & Seg(IndexSeg).EndPoint.X.ToString("R", Provider) & "," & Seg(IndexSeg).EndPoint.Y.ToString("R", Provider)
                         StWriter.WriteLine(newline)
                     Else
-                        newline = "A," & Seg(IndexSeg).Radious & "," & If(Seg(IndexSeg).IsBendLeft, "LEFT", "RIGHT")
+                        newline = "A," & Seg(IndexSeg).Radious.ToString("R", Provider) & "," & If(Seg(IndexSeg).IsBendLeft, "LEFT", "RIGHT")
                         StWriter.WriteLine(newline)
-                        newline = "P," & Seg(IndexSeg).EndPoint.X & "," & Seg(IndexSeg).EndPoint.Y
+                        newline = "P," & Seg(IndexSeg).EndPoint.X.ToString("R", Provider) & "," & Seg(IndexSeg).EndPoint.Y.ToString("R", Provider)
                         StWriter.WriteLine(newline)
                     End If
                 Next
