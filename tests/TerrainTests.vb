@@ -75,14 +75,15 @@ Public Class TerrainTests
     End Sub
 
     ''' <summary>
-    ''' A TIN file of the square (0,0)-(10,10) cut along its diagonal, on z = x + y.
+    ''' A TIN file of the square (0,0)-(10,10) cut along its diagonal, on z = x + y, with its lines in
+    ''' the order given.
     ''' </summary>
-    Private Shared Function WriteTin(PointCount As Integer) As String
+    Private Shared Function WriteTin(PointCount As Integer, TriangleCount As Integer, ParamArray Lines As Integer()()) As String
         Dim FileName As String = NewTempPath(".tin")
         Using W As New BinaryWriter(File.Create(FileName))
             W.Write(0) : W.Write(0) : W.Write(PointCount)
             For i As Integer = 0 To 19 : W.Write(0) : Next
-            W.Write(2) : W.Write(5)
+            W.Write(TriangleCount) : W.Write(Lines.Length)
             For i As Integer = 0 To 18 : W.Write(0) : Next
             For Each Value As Double In {0.0, 0.0, 0.0, 10.0, 10.0, 20.0}
                 W.Write(Value)
@@ -95,7 +96,7 @@ Public Class TerrainTests
             For Each EndPoint As Integer In {1, 2, 3, 2}
                 W.Write(0) : W.Write(EndPoint) : W.Write(0) : W.Write(0) : W.Write(0) : W.Write(0)
             Next
-            For Each Line As Integer() In {({0, 1}), ({1, 2}), ({2, 3}), ({3, 0}), ({0, 2})}
+            For Each Line As Integer() In Lines
                 W.Write(Line(0)) : W.Write(0) : W.Write(Line(1)) : W.Write(0)
             Next
         End Using
@@ -104,18 +105,36 @@ Public Class TerrainTests
 
     <Fact>
     Public Sub TinGivesElevationOfTheTriangleUnderThePoint()
-        Dim FileName As String = WriteTin(4)
+        Dim FileName As String = WriteTin(4, 2, {0, 1}, {1, 2}, {2, 3}, {3, 0}, {0, 2})
         Dim Model As New TIN(FileName)
         Assert.Equal(10.0, Model.GetPointElevation(At(7, 3)), 9)
         Assert.Equal(9.0, Model.GetPointElevation(At(2, 7)), 9)
         Dim Found As Triangle
         Assert.True(Model.GetTriangleByPoint(At(2, 7), Found))
         Assert.False(Model.GetTriangleByPoint(At(20, 20), Found))
+        ' The file is no longer held open once loaded.
+        File.Open(FileName, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+        File.Delete(FileName)
+    End Sub
+
+    ''' <summary>
+    ''' With the diagonal first, the second triangle starts on a line that already holds one; a header
+    ''' that counts a third triangle gets none.
+    ''' </summary>
+    <Fact>
+    Public Sub TinFindsEachTriangleOnceWhateverTheLineOrder()
+        Dim FileName As String = WriteTin(4, 3, {0, 2}, {0, 1}, {1, 2}, {2, 3}, {3, 0})
+        Dim Model As New TIN(FileName)
+        Assert.Equal(10.0, Model.GetPointElevation(At(7, 3)), 9)
+        Assert.Equal(15.0, Model.GetPointElevation(At(7, 8)), 9)
+        Dim Found As Triangle
+        Assert.False(Model.GetTriangleByPoint(At(0, 20), Found))
+        File.Delete(FileName)
     End Sub
 
     <Fact>
     Public Sub TinHeaderCountsLargerThanTheFileThrow()
-        Dim FileName As String = WriteTin(1000)
+        Dim FileName As String = WriteTin(1000, 2, {0, 1})
         Assert.Throws(Of InvalidDataException)(Function() New TIN(FileName))
         File.Delete(FileName)
     End Sub

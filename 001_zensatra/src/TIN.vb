@@ -98,199 +98,219 @@ Public Class TIN
         Dim LeftTriangleID As Int32
         Dim RightTriangleID As Int32
         Dim TriBuff As TriangleIDs
+        Dim OldV3 As Int32
 
         Dim FI As New System.IO.FileInfo(FileName)
         Dim FileSize As Int64
         FileSize = FI.Length()
         Dim FStr As New System.IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read)
-        Dim BStr As New System.IO.BinaryReader(FStr)
-        ' Header: two Int32, the point count, twenty Int32, the triangle and line counts, nineteen
-        ' Int32, six bounding doubles, then 87 doubles that are not used.
-        dnt = BStr.ReadInt32
-
-        dnt = BStr.ReadInt32
-        HdrPntCount = BStr.ReadInt32
-        Dim tmpp As Point3D
-        Dim tmpp2 As Point3D
-
-        For i = 0 To 19
+        Using BStr As New System.IO.BinaryReader(FStr)
+            ' Header: two Int32, the point count, twenty Int32, the triangle and line counts, nineteen
+            ' Int32, six bounding doubles, then 87 doubles that are not used.
             dnt = BStr.ReadInt32
-        Next
-        HdrTrglCount = BStr.ReadInt32
-        HdrLineCount = BStr.ReadInt32
-        For i = 0 To 18
-            dnt = BStr.ReadInt32
-        Next
-        Xmin = BStr.ReadDouble
-        Ymin = BStr.ReadDouble
-        Zmin = BStr.ReadDouble
-        Xmax = BStr.ReadDouble
-        Ymax = BStr.ReadDouble
-        Zmax = BStr.ReadDouble
 
-        Dim dbl As Double
-        dbl = BStr.ReadDouble
-        dbl = BStr.ReadDouble
-        dbl = BStr.ReadDouble
-        For i = 1 To 84
+            dnt = BStr.ReadInt32
+            HdrPntCount = BStr.ReadInt32
+            Dim tmpp As Point3D
+            Dim tmpp2 As Point3D
+
+            For i = 0 To 19
+                dnt = BStr.ReadInt32
+            Next
+            HdrTrglCount = BStr.ReadInt32
+            HdrLineCount = BStr.ReadInt32
+            For i = 0 To 18
+                dnt = BStr.ReadInt32
+            Next
+            Xmin = BStr.ReadDouble
+            Ymin = BStr.ReadDouble
+            Zmin = BStr.ReadDouble
+            Xmax = BStr.ReadDouble
+            Ymax = BStr.ReadDouble
+            Zmax = BStr.ReadDouble
+
+            Dim dbl As Double
             dbl = BStr.ReadDouble
-        Next
-        If HdrPntCount < 0 OrElse HdrLineCount < 0 OrElse HdrTrglCount < 0 OrElse
-            CLng(HdrPntCount) * 48L + CLng(HdrLineCount) * 16L > FileSize - FStr.Position Then
-            BStr.Close()
-            Throw New System.IO.InvalidDataException("Invalid TIN header counts.")
-        End If
-        ReDim ClPoints(HdrPntCount - 1)
-        For g = 0 To HdrPntCount - 1
-            ClPoints(g).X = BStr.ReadDouble
-            ClPoints(g).Y = BStr.ReadDouble
-            ClPoints(g).Z = BStr.ReadDouble
-        Next
-
-        ' Second Int32 of each point record, read as the point at the other end of that point's
-        ' line.
-        Dim save_lines(HdrPntCount - 1) As Integer ' Annoto a quale linea appartiene ogni vertice per harvesare i triangoto piu avanti
-
-        For f = 0 To HdrPntCount - 1
-            dnt = BStr.ReadInt32  ' Line
-            save_lines(f) = BStr.ReadInt32 ' Address
-            dnt = BStr.ReadInt32 ' Triangle
-            dnt = BStr.ReadInt32 ' Status
-            dnt = BStr.ReadInt32
-            dnt = BStr.ReadInt32
-        Next
-
-
-        ' Legge le righe
-        ReDim ClLines(HdrLineCount - 1)
-        Dim v1, v2 As Integer
-        For i = 0 To HdrLineCount - 1
-            v1 = BStr.ReadInt32
-            dnt = BStr.ReadInt32
-            v2 = BStr.ReadInt32
-            dnt = BStr.ReadInt32
-            If v1 < 0 OrElse v1 >= HdrPntCount OrElse v2 < 0 OrElse v2 >= HdrPntCount Then
+            dbl = BStr.ReadDouble
+            dbl = BStr.ReadDouble
+            For i = 1 To 84
+                dbl = BStr.ReadDouble
+            Next
+            If HdrPntCount < 0 OrElse HdrLineCount < 0 OrElse HdrTrglCount < 0 OrElse
+                CLng(HdrPntCount) * 48L + CLng(HdrLineCount) * 16L > FileSize - FStr.Position Then
                 BStr.Close()
-                Throw New System.IO.InvalidDataException("Invalid TIN vertex index.")
+                Throw New System.IO.InvalidDataException("Invalid TIN header counts.")
             End If
-            ' Endpoints are stored with V1 <= V2; the boundary test and the triangle search
-            ' compare against this order.
-            If v1 > v2 Then
-                ClLines(i).V1 = v2
-                ClLines(i).V2 = v1
-            Else
-                ClLines(i).V1 = v1
-                ClLines(i).V2 = v2
-            End If
-            ClLines(i).SegStat = SegmentStatus.NotDefined
-            If i = 0 Then
-                tmpp = ClPoints(ClLines(0).V1)
-                tmpp2 = ClPoints(ClLines(0).V2)
-                AvgLineLenght = EMath.Distance(tmpp, tmpp2, False)
-
-            Else
-                tmpp = ClPoints(ClLines(i).V1)
-                tmpp2 = ClPoints(ClLines(i).V2)
-                ' A running halving average rather than a true mean, so later lines weigh more;
-                ' lengths 2, 4, 6 give 3 and then 4.5, not 4. With no lines it stays 0.
-                AvgLineLenght = (AvgLineLenght + EMath.Distance(tmpp, tmpp2, False)) / 2
-            End If
-        Next
-        ' Each iteration only writes lines whose V1 equals its own point index, so no two threads
-        ' ever write the same ClLines element; keep that if this loop changes.
-        Parallel.For(0, HdrPntCount, Sub(i)
-
-                                         For LineID As Int32 = 0 To HdrLineCount - 1
-                                             ' A line counts as a boundary edge when it starts at
-                                             ' point i and ends at the point stored in that
-                                             ' point's record; T1 is set to Int32.MinValue and the
-                                             ' line is already non-NotDefined, so its one triangle
-                                             ' goes straight to T2.
-                                             If i = ClLines(LineID).V1 AndAlso save_lines(i) = ClLines(LineID).V2 Then
-
-                                                 ClLines(LineID).SegStat = SegmentStatus.IsLimit
-                                                 ClLines(LineID).T1 = Int32.MinValue
-                                             End If
-                                         Next
-                                     End Sub)
-
-        ' Legge i triangoli
-        ReDim ClTriangles(HdrTrglCount - 1)
-        For T = 0 To HdrTrglCount - 1
-            UpTriangleID = Int32.MinValue
-            LeftTriangleID = Int32.MinValue
-            RightTriangleID = Int32.MinValue
-
-            ' Takes the first line not yet shared by two triangles, finds a line sharing its V2 to
-            ' get the third vertex, then the line closing V1 to V3.
-            For VerticeAssignment = 0 To HdrLineCount - 1
-                If ClLines(VerticeAssignment).SegStat <> SegmentStatus.SecondAssigned Then
-                    UpTriangleID = VerticeAssignment
-                    TriBuff.V1 = ClLines(VerticeAssignment).V1
-                    TriBuff.V2 = ClLines(VerticeAssignment).V2
-
-                    For UpVertice = 0 To HdrLineCount - 1
-                        If ClLines(UpVertice).V1 = ClLines(UpTriangleID).V2 AndAlso UpVertice <> VerticeAssignment Then
-
-                            LeftTriangleID = UpVertice
-                            TriBuff.V3 = ClLines(UpVertice).V2
-                        End If
-                        If ClLines(UpVertice).V2 = ClLines(UpTriangleID).V2 AndAlso UpVertice <> VerticeAssignment Then
-
-                            LeftTriangleID = UpVertice
-                            TriBuff.V3 = ClLines(UpVertice).V1
-                        End If
-
-                        For VerticeRight = 0 To HdrLineCount - 1
-                            If (ClLines(VerticeRight).V1 = TriBuff.V1 And ClLines(VerticeRight).V2 = TriBuff.V3) Then
-                                RightTriangleID = VerticeRight
-                                Exit For
-                            End If
-                            If (ClLines(VerticeRight).V1 = TriBuff.V3 And ClLines(VerticeRight).V2 = TriBuff.V1) Then
-                                RightTriangleID = VerticeRight
-                                Exit For
-                            End If
-                        Next
-
-                        ' Stops trying other candidate lines at V2 as soon as a closing line is
-                        ' found, so the last match above decides V3.
-                        If RightTriangleID > Int32.MinValue Then Exit For
-                    Next
-
-                    ' The triangle is registered on its three lines only when all three were
-                    ' found; a line moves to SecondAssigned on its second triangle and is then
-                    ' skipped.
-                    If LeftTriangleID > Int32.MinValue And RightTriangleID > Int32.MinValue Then
-                        If ClLines(UpTriangleID).SegStat = SegmentStatus.NotDefined Then
-                            ClLines(UpTriangleID).T1 = T
-                            ClLines(UpTriangleID).SegStat = SegmentStatus.FirstAssigned
-                        Else
-                            ClLines(UpTriangleID).T2 = T
-                            ClLines(UpTriangleID).SegStat = SegmentStatus.SecondAssigned
-                        End If
-
-                        If ClLines(LeftTriangleID).SegStat = SegmentStatus.NotDefined Then
-                            ClLines(LeftTriangleID).T1 = T
-                            ClLines(LeftTriangleID).SegStat = SegmentStatus.FirstAssigned
-                        Else
-                            ClLines(LeftTriangleID).T2 = T
-                            ClLines(LeftTriangleID).SegStat = SegmentStatus.SecondAssigned
-                        End If
-
-                        If ClLines(RightTriangleID).SegStat = SegmentStatus.NotDefined Then
-                            ClLines(RightTriangleID).T1 = T
-                            ClLines(RightTriangleID).SegStat = SegmentStatus.FirstAssigned
-                        Else
-                            ClLines(RightTriangleID).T2 = T
-                            ClLines(RightTriangleID).SegStat = SegmentStatus.SecondAssigned
-                        End If
-                        Exit For
-                    End If
-                End If
+            ReDim ClPoints(HdrPntCount - 1)
+            For g = 0 To HdrPntCount - 1
+                ClPoints(g).X = BStr.ReadDouble
+                ClPoints(g).Y = BStr.ReadDouble
+                ClPoints(g).Z = BStr.ReadDouble
             Next
 
-            ClTriangles(T) = TriBuff
-        Next
+            ' Second Int32 of each point record, read as the point at the other end of that point's
+            ' line.
+            Dim save_lines(HdrPntCount - 1) As Integer ' Annoto a quale linea appartiene ogni vertice per harvesare i triangoto piu avanti
+
+            For f = 0 To HdrPntCount - 1
+                dnt = BStr.ReadInt32  ' Line
+                save_lines(f) = BStr.ReadInt32 ' Address
+                dnt = BStr.ReadInt32 ' Triangle
+                dnt = BStr.ReadInt32 ' Status
+                dnt = BStr.ReadInt32
+                dnt = BStr.ReadInt32
+            Next
+
+
+            ' Legge le righe
+            ReDim ClLines(HdrLineCount - 1)
+            Dim v1, v2 As Integer
+            For i = 0 To HdrLineCount - 1
+                v1 = BStr.ReadInt32
+                dnt = BStr.ReadInt32
+                v2 = BStr.ReadInt32
+                dnt = BStr.ReadInt32
+                If v1 < 0 OrElse v1 >= HdrPntCount OrElse v2 < 0 OrElse v2 >= HdrPntCount Then
+                    BStr.Close()
+                    Throw New System.IO.InvalidDataException("Invalid TIN vertex index.")
+                End If
+                ' Endpoints are stored with V1 <= V2; the boundary test and the triangle search
+                ' compare against this order.
+                If v1 > v2 Then
+                    ClLines(i).V1 = v2
+                    ClLines(i).V2 = v1
+                Else
+                    ClLines(i).V1 = v1
+                    ClLines(i).V2 = v2
+                End If
+                ClLines(i).SegStat = SegmentStatus.NotDefined
+                If i = 0 Then
+                    tmpp = ClPoints(ClLines(0).V1)
+                    tmpp2 = ClPoints(ClLines(0).V2)
+                    AvgLineLenght = EMath.Distance(tmpp, tmpp2, False)
+
+                Else
+                    tmpp = ClPoints(ClLines(i).V1)
+                    tmpp2 = ClPoints(ClLines(i).V2)
+                    ' A running halving average rather than a true mean, so later lines weigh more;
+                    ' lengths 2, 4, 6 give 3 and then 4.5, not 4. With no lines it stays 0.
+                    AvgLineLenght = (AvgLineLenght + EMath.Distance(tmpp, tmpp2, False)) / 2
+                End If
+            Next
+            ' Each iteration only writes lines whose V1 equals its own point index, so no two threads
+            ' ever write the same ClLines element; keep that if this loop changes.
+            Parallel.For(0, HdrPntCount, Sub(i)
+
+                                             For LineID As Int32 = 0 To HdrLineCount - 1
+                                                 ' A line counts as a boundary edge when it starts at
+                                                 ' point i and ends at the point stored in that
+                                                 ' point's record; T1 is set to Int32.MinValue and the
+                                                 ' line is already non-NotDefined, so its one triangle
+                                                 ' goes straight to T2.
+                                                 If i = ClLines(LineID).V1 AndAlso save_lines(i) = ClLines(LineID).V2 Then
+
+                                                     ClLines(LineID).SegStat = SegmentStatus.IsLimit
+                                                     ClLines(LineID).T1 = Int32.MinValue
+                                                 End If
+                                             Next
+                                         End Sub)
+
+            ' Legge i triangoli
+            ReDim ClTriangles(HdrTrglCount - 1)
+            For T = 0 To HdrTrglCount - 1
+                UpTriangleID = Int32.MinValue
+                LeftTriangleID = Int32.MinValue
+                RightTriangleID = Int32.MinValue
+
+                ' Takes the first line not yet shared by two triangles, finds a line sharing its V2 to
+                ' get the third vertex, then the line closing V1 to V3.
+                For VerticeAssignment = 0 To HdrLineCount - 1
+                    If ClLines(VerticeAssignment).SegStat <> SegmentStatus.SecondAssigned Then
+                        ' Each candidate line starts its search afresh, with no third vertex yet.
+                        LeftTriangleID = Int32.MinValue
+                        RightTriangleID = Int32.MinValue
+                        TriBuff.V3 = -1
+                        UpTriangleID = VerticeAssignment
+                        TriBuff.V1 = ClLines(VerticeAssignment).V1
+                        TriBuff.V2 = ClLines(VerticeAssignment).V2
+                        ' A line that already holds one triangle needs a third vertex other than that
+                        ' triangle's.
+                        OldV3 = -1
+                        If ClLines(VerticeAssignment).SegStat = SegmentStatus.FirstAssigned Then
+                            With ClTriangles(ClLines(VerticeAssignment).T1)
+                                OldV3 = .V1 + .V2 + .V3 - TriBuff.V1 - TriBuff.V2
+                            End With
+                        End If
+
+                        For UpVertice = 0 To HdrLineCount - 1
+                            If ClLines(UpVertice).V1 = ClLines(UpTriangleID).V2 AndAlso UpVertice <> VerticeAssignment AndAlso ClLines(UpVertice).V2 <> OldV3 Then
+
+                                LeftTriangleID = UpVertice
+                                TriBuff.V3 = ClLines(UpVertice).V2
+                            End If
+                            If ClLines(UpVertice).V2 = ClLines(UpTriangleID).V2 AndAlso UpVertice <> VerticeAssignment AndAlso ClLines(UpVertice).V1 <> OldV3 Then
+
+                                LeftTriangleID = UpVertice
+                                TriBuff.V3 = ClLines(UpVertice).V1
+                            End If
+
+                            For VerticeRight = 0 To HdrLineCount - 1
+                                If (ClLines(VerticeRight).V1 = TriBuff.V1 And ClLines(VerticeRight).V2 = TriBuff.V3) Then
+                                    RightTriangleID = VerticeRight
+                                    Exit For
+                                End If
+                                If (ClLines(VerticeRight).V1 = TriBuff.V3 And ClLines(VerticeRight).V2 = TriBuff.V1) Then
+                                    RightTriangleID = VerticeRight
+                                    Exit For
+                                End If
+                            Next
+
+                            ' Stops trying other candidate lines at V2 as soon as a closing line is
+                            ' found, so the last match above decides V3.
+                            If RightTriangleID > Int32.MinValue Then Exit For
+                        Next
+
+                        ' The triangle is registered on its three lines only when all three were
+                        ' found; a line moves to SecondAssigned on its second triangle and is then
+                        ' skipped.
+                        If LeftTriangleID > Int32.MinValue And RightTriangleID > Int32.MinValue Then
+                            If ClLines(UpTriangleID).SegStat = SegmentStatus.NotDefined Then
+                                ClLines(UpTriangleID).T1 = T
+                                ClLines(UpTriangleID).SegStat = SegmentStatus.FirstAssigned
+                            Else
+                                ClLines(UpTriangleID).T2 = T
+                                ClLines(UpTriangleID).SegStat = SegmentStatus.SecondAssigned
+                            End If
+
+                            If ClLines(LeftTriangleID).SegStat = SegmentStatus.NotDefined Then
+                                ClLines(LeftTriangleID).T1 = T
+                                ClLines(LeftTriangleID).SegStat = SegmentStatus.FirstAssigned
+                            Else
+                                ClLines(LeftTriangleID).T2 = T
+                                ClLines(LeftTriangleID).SegStat = SegmentStatus.SecondAssigned
+                            End If
+
+                            If ClLines(RightTriangleID).SegStat = SegmentStatus.NotDefined Then
+                                ClLines(RightTriangleID).T1 = T
+                                ClLines(RightTriangleID).SegStat = SegmentStatus.FirstAssigned
+                            Else
+                                ClLines(RightTriangleID).T2 = T
+                                ClLines(RightTriangleID).SegStat = SegmentStatus.SecondAssigned
+                            End If
+                            Exit For
+                        End If
+                    End If
+                Next
+
+                ' No line could take another triangle, so the file holds no more than those found, and
+                ' lookups see only them.
+                If LeftTriangleID = Int32.MinValue OrElse RightTriangleID = Int32.MinValue Then
+                    HdrTrglCount = T
+                    Exit For
+                End If
+                ClTriangles(T) = TriBuff
+            Next
+        End Using
 
     End Sub
 
