@@ -18,6 +18,7 @@ Public Class GeodesyTests
         Assert.Equal(10000000.0, Utm33S.FalseNorthing)
         Assert.Equal(15.0, EMath.RadDeg(Utm33S.LongOrigin), 9)
         Assert.Equal(31, Projection.SetUTM(0, True).UTMzone)
+        Assert.Equal(3.0, EMath.RadDeg(New Projection().LongOrigin), 9)
     End Sub
 
     <Fact>
@@ -30,6 +31,10 @@ Public Class GeodesyTests
         Dim Inverted = DatumShift.InvertRotations(Shift)
         Assert.Equal(-OneSecond, Inverted.RotationXrad)
         Assert.Equal(2 * OneSecond, Inverted.RotationYrad)
+        Assert.Equal(-87.0, Inverted.DeltaX)
+        Assert.Equal(1.5, Inverted.ScaleFactorPPM)
+        Assert.Equal("PV7p", Inverted.ShortMethod)
+        Assert.Equal("ED50", Inverted.DatumName)
     End Sub
 
 End Class

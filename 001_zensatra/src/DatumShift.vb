@@ -239,9 +239,9 @@ Public Class DatumShift
     ''' <remarks>It may be needed to change the sign of rotations if you are transforming from 
     ''' I version of International datum to a O version</remarks>
     Public Shared Function InvertRotations(Original As DatumShift) As DatumShift
-        ' The result is a new default instance, so Original is not modified; a rotation of 2e-6
-        ' rad becomes -2e-6 rad.
-        Dim DshTmp As New DatumShift
+        ' The result is a copy, so Original is not modified; only the rotations change sign, so a
+        ' rotation of 2e-6 rad becomes -2e-6 rad.
+        Dim DshTmp As DatumShift = CType(Original.MemberwiseClone(), DatumShift)
         DshTmp.rX = -Original.rX
         DshTmp.rY = -Original.rY
         DshTmp.rZ = -Original.rZ
