@@ -104,7 +104,7 @@ Public Class Projection
         iMethod = "UTM"
         iUTMZone = 31
         iHemisphere = True
-        iLonF = 3
+        iLonF = EMath.DegRad(3)
         iLatF = 0
         iLat1 = 0
         iLat2 = 0
