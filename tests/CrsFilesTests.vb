@@ -53,7 +53,7 @@ Public Class CrsFilesTests
         Dim Shift = DatumShift.SetConversion(10, 20, 30, OneSecond, 0, 3 * OneSecond, 0.5, True, "D_Test")
         Assert.True(CrsFiles.SaveEsriPrj(FileName, New Ellipsoid(7019), Lcc2, Shift))
         Dim Ell As Ellipsoid = Nothing, Proj As Projection = Nothing, Conv As DatumShift = Nothing
-        Assert.True(CrsFiles.LoadEsriPrj(FileName, Ell, Proj, Conv))
+        WithCulture("de-DE", Sub() Assert.True(CrsFiles.LoadEsriPrj(FileName, Ell, Proj, Conv)))
         Assert.Equal("LCC2", Proj.Method)
         Assert.Equal("USA_Lambert", Proj.Name)
         Assert.Equal(33.0, EMath.RadDeg(Proj.FirstParallel), 9)
@@ -64,6 +64,12 @@ Public Class CrsFilesTests
         Assert.Equal(0.5, Conv.ScaleFactorPPM)
         Assert.Equal("D_Test", Conv.DatumName)
         Assert.Equal(298.257222101, Ell.InvFlattening)
+
+        Dim Frame = DatumShift.SetConversion(10, 20, 30, OneSecond, 0, 0, 0.5, False, "D_Frame")
+        Assert.True(CrsFiles.SaveEsriPrj(FileName, New Ellipsoid(7019), Lcc2, Frame))
+        Assert.True(CrsFiles.LoadEsriPrj(FileName, Ell, Proj, Conv))
+        Assert.Equal(-1.0, Conv.RotationXsec, 9)
+        Assert.Equal(10.0, Conv.DeltaX)
 
         Dim Badekas = DatumShift.SetConversion(1, 2, 3, 4 * OneSecond, 0, 0, 5, 4000000, 500000, 4900000, "MBD")
         Assert.True(CrsFiles.SaveEsriPrj(FileName, New Ellipsoid(7022), Projection.SetUTM(33, True), Badekas))

@@ -94,10 +94,10 @@ Public Module CrsFiles
 
         myShortLine = sr.ReadLine()
 
-        ' A line without a colon, including a blank line, gives InStr 0 and then Left with length
-        ' -1, which throws ArgumentException instead of returning False. Only the first colon
-        ' splits, so a value may contain further colons.
+        ' A line without a colon, including a blank line, returns False like an unknown label. Only
+        ' the first colon splits, so a value may contain further colons.
         posColonnes = InStr(myShortLine, ":", CompareMethod.Text)
+        If posColonnes = 0 Then Return False
         strParam = Strings.Left(myShortLine, posColonnes - 1)
         strParam = UCase(Trim(strParam))
 
@@ -645,7 +645,7 @@ ByRef Ellipsoid As zensatra.Ellipsoid, ByRef Projection As zensatra.Projection, 
     Dim ProjectionMethod As String = "UTM"
     Dim UTMZone As Integer = 31
     Dim UTMNorthHemi As Boolean = True
-    Dim OriginLongitude As Double = 3.0
+    Dim OriginLongitude As Double = EMath.DegRad(3.0)
     Dim OriginLatitude As Double = 0.0
     Dim FirstParallel As Double = 0.0
     Dim SecondParallel As Double = 0.0
@@ -669,6 +669,7 @@ ByRef Ellipsoid As zensatra.Ellipsoid, ByRef Projection As zensatra.Projection, 
     Dim AllParams(0) As String
     Dim NoParams As Integer
     Dim firstParam As Integer = 0
+    Dim Provider As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
 
     Using sr As New StreamReader(FileName)
       AllPrm = sr.ReadToEnd()
@@ -710,10 +711,10 @@ ByRef Ellipsoid As zensatra.Ellipsoid, ByRef Projection As zensatra.Projection, 
 
         Case "SPHEROID" ' we can have definition of the Ellipsoids (and some coincide with EPSG codes)
           EllipsoidName = AllParams(i + 1)
-          ' Numeric tokens are converted with the current culture, while .prj files use a dot as
-          ' decimal separator.
-          EllipsoidSemimayor = CType(AllParams(i + 2), Double)
-          EllipsoidInvFlattening = CType(AllParams(i + 3), Double)
+          ' Numeric tokens are parsed with a dot as decimal separator, as .prj files write them,
+          ' whatever the current culture.
+          EllipsoidSemimayor = Double.Parse(AllParams(i + 2), Provider)
+          EllipsoidInvFlattening = Double.Parse(AllParams(i + 3), Provider)
           i = i + 3
 
         Case "DATUM" ' datum definition is important for datum conversions
@@ -725,13 +726,13 @@ ByRef Ellipsoid As zensatra.Ellipsoid, ByRef Projection As zensatra.Projection, 
         ' arc-seconds and become radians; for example 1 second is 1/3600 degree, about 4.848e-6
         ' rad. The scale stays in ppm.
         Case "TOWGS84" ' Conversion parameters (e.g. for WGS94 to ED79)
-          ConversionDeltaX = CType(AllParams(i + 1), Double)
-          ConversionDeltaY = CType(AllParams(i + 2), Double)
-          ConversionDeltaZ = CType(AllParams(i + 3), Double)
-          ConversionScalePPM = CType(AllParams(i + 7), Double)
-          ConversionRotX = EMath.DegRad(CType(AllParams(i + 4), Double) / 3600)
-          ConversionRotY = EMath.DegRad(CType(AllParams(i + 5), Double) / 3600)
-          ConversionRotZ = EMath.DegRad(CType(AllParams(i + 6), Double) / 3600)
+          ConversionDeltaX = Double.Parse(AllParams(i + 1), Provider)
+          ConversionDeltaY = Double.Parse(AllParams(i + 2), Provider)
+          ConversionDeltaZ = Double.Parse(AllParams(i + 3), Provider)
+          ConversionScalePPM = Double.Parse(AllParams(i + 7), Provider)
+          ConversionRotX = EMath.DegRad(Double.Parse(AllParams(i + 4), Provider) / 3600)
+          ConversionRotY = EMath.DegRad(Double.Parse(AllParams(i + 5), Provider) / 3600)
+          ConversionRotZ = EMath.DegRad(Double.Parse(AllParams(i + 6), Provider) / 3600)
           i = i + 7
 
         ' Only transverse Mercator, Lambert conformal conic and Mercator are accepted. Any other
@@ -755,19 +756,19 @@ ByRef Ellipsoid As zensatra.Ellipsoid, ByRef Projection As zensatra.Projection, 
           ' written. An unknown parameter name is ignored, but its value token is still skipped.
           strprj = Strings.LCase(AllParams(i + 1))
           If strprj = "central_meridian" Then
-            OriginLongitude = EMath.DegRad(CType(AllParams(i + 2), Double))
+            OriginLongitude = EMath.DegRad(Double.Parse(AllParams(i + 2), Provider))
           ElseIf strprj = "scale_factor" Then
-            ScaleFactor = CType(AllParams(i + 2), Double)
+            ScaleFactor = Double.Parse(AllParams(i + 2), Provider)
           ElseIf strprj = "standard_parallel_1" Then
-            FirstParallel = EMath.DegRad(CType(AllParams(i + 2), Double))
+            FirstParallel = EMath.DegRad(Double.Parse(AllParams(i + 2), Provider))
           ElseIf strprj = "standard_parallel_2" Then
-            SecondParallel = EMath.DegRad(CType(AllParams(i + 2), Double))
+            SecondParallel = EMath.DegRad(Double.Parse(AllParams(i + 2), Provider))
           ElseIf strprj = "latitude_of_origin" Then
-            OriginLatitude = EMath.DegRad(CType(AllParams(i + 2), Double))
+            OriginLatitude = EMath.DegRad(Double.Parse(AllParams(i + 2), Provider))
           ElseIf strprj = "false_easting" Then
-            FalseEasting = CType(AllParams(i + 2), Double)
+            FalseEasting = Double.Parse(AllParams(i + 2), Provider)
           ElseIf strprj = "false_northing" Then
-            FalseNorthing = CType(AllParams(i + 2), Double)
+            FalseNorthing = Double.Parse(AllParams(i + 2), Provider)
           End If
           i = i + 2
 
@@ -846,6 +847,9 @@ ByRef Ellipsoid As zensatra.Ellipsoid, ByRef Projection As zensatra.Projection, 
     ' With an EPSG code, the second bracket closes SPHEROID after AUTHORITY. Code 9999 writes no
     ' AUTHORITY and closes SPHEROID directly.
     strprj = strprj & If(Ellipsoid.ID = 9999, "]", ",AUTHORITY[" & Chr(34) & "EPSG" & Chr(34) & "," & Chr(34) & Ellipsoid.ID & Chr(34) & "]]")
+    ' TOWGS84 holds position-vector rotations, so a coordinate-frame shift is written with the
+    ' signs of its rotations changed.
+    If ConversionParam.ShortMethod = "CF7p" Then ConversionParam = DatumShift.InvertRotations(ConversionParam)
     ' TOWGS84 holds seven values and has no place for a reference point, so MB10p writes none.
     ' Rotations go out in arc-seconds and the scale in ppm, the units LoadEsriPrj reads.
     If ConversionParam.ShortMethod <> "MB10p" Then
