@@ -23,6 +23,25 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub EllipsoidDialogStaysOpenUntilItsEntryCanBeUsed()
+        Dim Dialog As New frmEllipsoid(New Ellipsoid(9999, "Local", 6378000, 298))
+        Dim Rejected As New List(Of DialogResult)
+        Dim Result = ShowAndAct(Dialog, Sub()
+                                            Dialog.TbAxis.Text = ""
+                                            Dialog.OK_Button.PerformClick()
+                                            Rejected.Add(Dialog.DialogResult)
+                                            Dialog.rbStandard.Checked = True
+                                            Dialog.OK_Button.PerformClick()
+                                            Rejected.Add(Dialog.DialogResult)
+                                            Dialog.cbEllipsList.SelectedIndex = Dialog.cbEllipsList.FindStringExact("[7022] International 1924")
+                                            Dialog.OK_Button.PerformClick()
+                                        End Sub)
+        Assert.Equal(New DialogResult() {DialogResult.None, DialogResult.None}, Rejected.ToArray())
+        Assert.Equal(DialogResult.OK, Result)
+        Assert.Equal(7022, Dialog.SelectedEllipsoid.ID)
+    End Sub
+
+    <Fact>
     Public Sub ProjectionDialogReturnsTheOtherHemisphere()
         Dim Dialog As New frmProjection(Projection.SetUTM(33, True))
         Dim Result = ShowAndAct(Dialog, Sub()
@@ -39,6 +58,8 @@ Public Class DialogTests
         Dim OneSecond As Double = EMath.DegRad(1.0 / 3600.0)
         Dim Dialog As New frmConvParam(DatumShift.SetConversion(-87, -98, -121, OneSecond, 0, 0, 1.5, True, "ED50"))
         Dim Result = ShowAndAct(Dialog, Sub()
+                                            Dialog.tbDX.Focus()
+                                            Dialog.tbDX.Text = "abc"
                                             Dialog.TbDatumName.Focus()
                                             Dialog.TbDatumName.Text = "ED50 Europe"
                                             Dialog.OK_Button.Focus()
@@ -48,6 +69,7 @@ Public Class DialogTests
         Dim Shift As DatumShift = Dialog.SelectedToWgs84
         Assert.Equal("PV7p", Shift.ShortMethod)
         Assert.Equal("ED50 Europe", Shift.DatumName)
+        Assert.Equal(-87.0, Shift.DeltaX)
         Assert.Equal(-98.0, Shift.DeltaY)
         Assert.Equal(1.0, Shift.RotationXsec, 6)
         Assert.Equal(1.5, Shift.ScaleFactorPPM)

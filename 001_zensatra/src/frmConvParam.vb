@@ -94,36 +94,42 @@ Public Class frmConvParam
 
     ''' <summary>
     ''' Each rebuild reads the displayed text, so stored values keep only the shown decimals, e.g. a
-    ''' DeltaX of 0.123456 becomes 0.1235. CDbl follows the current culture and raises an exception
-    ''' on empty or non-numeric text.
+    ''' DeltaX of 0.123456 becomes 0.1235. CDbl follows the current culture; empty or non-numeric
+    ''' text in any box leaves the parameters as they were.
     ''' </summary>
     Private Sub ConvParam_Changed() Handles tbDX.LostFocus, tbDY.LostFocus, tbDZ.LostFocus, tbRX.LostFocus, tbRY.LostFocus, tbRZ.LostFocus, tbDS.LostFocus, tbXP.LostFocus, tbYP.LostFocus, tbZP.LostFocus, TbDatumName.LostFocus
         Dim dx, dy, dz, rx, ry, rz, ds, xp, yp, zp As Double
-        dx = CDbl(tbDX.Text)
-        dy = CDbl(tbDY.Text)
-        dz = CDbl(tbDZ.Text)
+        Try
+            dx = CDbl(tbDX.Text)
+            dy = CDbl(tbDY.Text)
+            dz = CDbl(tbDZ.Text)
 
-        Select Case cbRotUnit.SelectedIndex
-            Case 0
-                rx = EMath.DegRad(CDbl(tbRX.Text))
-                ry = EMath.DegRad(CDbl(tbRY.Text))
-                rz = EMath.DegRad(CDbl(tbRZ.Text))
-            Case 1
-                ' Seconds to degrees: 36 seconds / 3600 = 0.01 degree before converting to
-                ' radians.
-                rx = EMath.DegRad(CDbl(tbRX.Text) / 3600.0R)
-                ry = EMath.DegRad(CDbl(tbRY.Text) / 3600.0R)
-                rz = EMath.DegRad(CDbl(tbRZ.Text) / 3600.0R)
-            Case Else
-                rx = CDbl(tbRX.Text)
-                ry = CDbl(tbRY.Text)
-                rz = CDbl(tbRZ.Text)
-        End Select
+            Select Case cbRotUnit.SelectedIndex
+                Case 0
+                    rx = EMath.DegRad(CDbl(tbRX.Text))
+                    ry = EMath.DegRad(CDbl(tbRY.Text))
+                    rz = EMath.DegRad(CDbl(tbRZ.Text))
+                Case 1
+                    ' Seconds to degrees: 36 seconds / 3600 = 0.01 degree before converting to
+                    ' radians.
+                    rx = EMath.DegRad(CDbl(tbRX.Text) / 3600.0R)
+                    ry = EMath.DegRad(CDbl(tbRY.Text) / 3600.0R)
+                    rz = EMath.DegRad(CDbl(tbRZ.Text) / 3600.0R)
+                Case Else
+                    rx = CDbl(tbRX.Text)
+                    ry = CDbl(tbRY.Text)
+                    rz = CDbl(tbRZ.Text)
+            End Select
 
-        ds = CDbl(tbDS.Text)
-        xp = CDbl(tbXP.Text)
-        yp = CDbl(tbYP.Text)
-        zp = CDbl(tbZP.Text)
+            ds = CDbl(tbDS.Text)
+            xp = CDbl(tbXP.Text)
+            yp = CDbl(tbYP.Text)
+            zp = CDbl(tbZP.Text)
+        Catch ex As Exception
+            ' The entry is rejected, and the boxes show the last valid parameters again.
+            UpdateParamFields(ActiveParam)
+            Exit Sub
+        End Try
 
         ' With no method selected (index -1) the previous parameter set stays unchanged.
         Select Case cbConvMethod.SelectedIndex

@@ -50,9 +50,13 @@ Public Class frmEllipsoid
     End Property
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
+        ' An axis or flattening that will not parse, or no entry chosen from the list, keeps the
+        ' dialog open.
         If IsCustom Then
+            If Not (IsNumeric(TbAxis.Text) And IsNumeric(tbInvFlat.Text)) Then Exit Sub
             ActEll = New Ellipsoid(9999, TbName.Text, CDbl(TbAxis.Text), CDbl(tbInvFlat.Text))
         Else
+            If cbEllipsList.SelectedIndex < 0 Then Exit Sub
             ' Valid because Load adds the combo items in the same order as EllipsList.
             ActEll = EllipsList(cbEllipsList.SelectedIndex)
         End If

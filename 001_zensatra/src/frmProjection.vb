@@ -106,8 +106,9 @@ Public Class frmProjection
             Case 1
                 ProjParam = Projection.SetTMerc(EMath.DegRad(ParamVal1), EMath.DegRad(ParamVal2), ParamVal3, ParamVal4, ParamVal5, Me.TbProjName.Text)
             Case 2
-                ' A zone of 0, which is also what unparsable text gives, is raised to 1.
-                If ParamVal1 = 0 Then
+                ' A zone of 0, which is also what unparsable text gives, is raised to 1, and so is
+                ' one beyond the integer range.
+                If ParamVal1 = 0 Or Math.Abs(ParamVal1) >= Integer.MaxValue Then
                     ParamVal1 = 1
                 End If
                 ' The hemisphere is carried only by the button text, read from its first letter:
@@ -366,12 +367,12 @@ Public Class frmProjection
 
     ''' <summary>
     ''' Toggles the hemisphere and rebuilds the UTM projection from zone text that may not yet have
-    ''' been committed. If that text will not parse, zone 1 is used.
+    ''' been committed. If that text will not parse as an integer, zone 1 is used.
     ''' </summary>
     Private Sub btParam7_Click(sender As Object, e As EventArgs) Handles btParam7.Click
         Dim ParamZone As Double
         Try
-            ParamZone = CDbl(tbParam1.Text)
+            ParamZone = CInt(tbParam1.Text)
         Catch ex As Exception
             ParamZone = 1
         End Try
