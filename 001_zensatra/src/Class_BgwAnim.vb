@@ -68,12 +68,12 @@ Public Class Class_BgwAnim
         PointsCoord(3).Y = CenterCoord.Y
 
         'Step 4
-        PointsCoord(4).X = CenterCoord.X + FirstRadious * Sen30
-        PointsCoord(4).Y = CenterCoord.Y + FirstRadious * (-Sen60)
+        PointsCoord(4).X = CenterCoord.X + FirstRadious * Sen60
+        PointsCoord(4).Y = CenterCoord.Y + FirstRadious * (-Sen30)
 
         'Step 5
-        PointsCoord(5).X = CenterCoord.X + FirstRadious * Sen60
-        PointsCoord(5).Y = CenterCoord.Y + FirstRadious * (-Sen30)
+        PointsCoord(5).X = CenterCoord.X + FirstRadious * Sen30
+        PointsCoord(5).Y = CenterCoord.Y + FirstRadious * (-Sen60)
 
         'Step 6
         PointsCoord(6).X = CenterCoord.X
@@ -92,12 +92,12 @@ Public Class Class_BgwAnim
         PointsCoord(9).Y = CenterCoord.Y
 
         'Step 10
-        PointsCoord(10).X = CenterCoord.X + FirstRadious * (-Sen30)
-        PointsCoord(10).Y = CenterCoord.Y + FirstRadious * Sen60
+        PointsCoord(10).X = CenterCoord.X + FirstRadious * (-Sen60)
+        PointsCoord(10).Y = CenterCoord.Y + FirstRadious * Sen30
 
         'Step 11
-        PointsCoord(11).X = CenterCoord.X + FirstRadious * (-Sen60)
-        PointsCoord(11).Y = CenterCoord.Y + FirstRadious * Sen30
+        PointsCoord(11).X = CenterCoord.X + FirstRadious * (-Sen30)
+        PointsCoord(11).Y = CenterCoord.Y + FirstRadious * Sen60
 
         ' This gives AnimBitmap a picture that matches ActStep 0 before the first NextStep.
         DrawIcon(0)
@@ -131,10 +131,11 @@ Public Class Class_BgwAnim
 
         ' The bitmap is reused, so the previous frame must be erased first.
         IconCNC.Clear(Color.Transparent)
+        ' The point is the upper-left corner of the dot's bounding box, so shifting the drawing
+        ' back by half a dot puts each dot's centre on its ring point.
+        IconCNC.TranslateTransform(-SecondRadious / 2.0F, -SecondRadious / 2.0F)
 
         DrawStep = AnimStep
-        ' The point is the upper-left corner of the dot's bounding box, so each dot's centre lies
-        ' SecondRadious / 2 to the right of and below its point.
         IconCNC.FillEllipse(WhiteBrush, PointsCoord(DrawStep).X, PointsCoord(DrawStep).Y, SecondRadious, SecondRadious)
 
         DrawStep = If(DrawStep = 11, 0, DrawStep + 1)
@@ -169,6 +170,12 @@ Public Class Class_BgwAnim
 
         DrawStep = If(DrawStep = 11, 0, DrawStep + 1)
         IconCNC.FillEllipse(WhiteBrush, PointsCoord(DrawStep).X, PointsCoord(DrawStep).Y, SecondRadious, SecondRadious)
+
+        ' Graphics and brushes hold GDI handles, released here on every step.
+        For Each UsedBrush As SolidBrush In {WhiteBrush, Grey01Brush, Grey02Brush, Grey03Brush, Grey04Brush, Grey05Brush, Grey06Brush, Grey07Brush, Grey08Brush}
+            UsedBrush.Dispose()
+        Next
+        IconCNC.Dispose()
 
         Return True
 
