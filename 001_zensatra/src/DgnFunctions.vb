@@ -37,11 +37,13 @@ Module DgnFunctions
                     If SubKeyName.StartsWith("{") Then
                         Dim pathkey2 As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\\Wow6432Node\\Bentley\\Microstation\\" & SubKeyName)
                         MsV8WorkSpace = CStr(pathkey2.GetValue("WorkspacePath"))
+                        pathkey2.Close()
                         ' On this branch the product counts as installed only if at least one "{"
                         ' subkey exists; an existing but empty parent key returns False.
                         IsInstalled = True
                     End If
                 Next
+                pathkey.Close()
             Else
                 IsInstalled = False
             End If
@@ -58,8 +60,10 @@ Module DgnFunctions
                     If SubKeyName.StartsWith("{") Then
                         Dim pathkey2 As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\\Bentley\\Microstation\\" & SubKeyName)
                         MsV8WorkSpace = CStr(pathkey2.GetValue("WorkspacePath"))
+                        pathkey2.Close()
                     End If
                 Next
+                pathkey.Close()
             Else
                 IsInstalled = False
             End If
@@ -360,10 +364,10 @@ Module DgnFunctions
     ''' allocate it yourself.
     ''' </summary>
     Public Function LoadColorTable(ByVal FileName As String, ByRef ColorTable As System.Drawing.Color()) As Boolean
-        ' File.Open with only a mode asks for read-write access and no sharing, so a read-only
-        ' file or one held open elsewhere throws, as does a missing file. The Using block closes
-        ' the reader and the underlying stream even when a read fails.
-        Using BinReader As New BinaryReader(File.Open(FileName, FileMode.Open))
+        ' The file is opened for reading only and shared with other programs, so a read-only file
+        ' or one held open elsewhere loads; a missing file throws. The Using block closes the
+        ' reader and the underlying stream even when a read fails.
+        Using BinReader As New BinaryReader(File.Open(FileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
             ' The file is 256 RGB triplets, 768 bytes, in that order. The first triplet goes to
             ' index 255 and the remaining 255 fill indexes 0 to 254, so entry i (0 to 254) sits at
             ' byte offset 3 * (i + 1); for example, index 10 starts at byte 33.
