@@ -135,8 +135,8 @@ Public Class PlotSettings
         'verifica á qual versão pertence o arquivo
         Dim Ver As Integer
         ' Only "0.1" selects the text-named format. Any other version, including the "0.2" written
-        ' by SaveConfigXml, is read as numeric enum values.
-        Select Case XmlDoc.Root.Attribute("version").Value
+        ' by SaveConfigXml, or none, is read as numeric enum values.
+        Select Case XmlDoc.Root.Attribute("version")?.Value
             Case "0.1"
                 Ver = 1
             Case Else
