@@ -23,8 +23,10 @@ Public Class McsTests
         Dim Origin As Point3D, NoPoints As Integer, Points() As Point3D = Nothing
         Assert.False(Functions.ParseMcs("d,t,0,east,2000,0,0,1,1,2", iDate, iTime, KP, Origin, Heading, NoPoints, Points))
         Assert.True(Functions.ParseMcs("d,t,0,1000,2000,0,0,2,x,1,5,6", iDate, iTime, KP, Origin, Heading, NoPoints, Points))
+        Assert.Equal(1, NoPoints)
         Assert.Equal(5.0, Points(0).X)
         Assert.Equal(6.0, Points(0).Y)
+        Assert.False(Functions.ParseMcs("", iDate, iTime, KP, Origin, Heading, NoPoints, Points))
     End Sub
 
     <Fact>

@@ -31,7 +31,7 @@ Module Functions
     ''' <summary>
     ''' Field layout: 0 date, 1 time, 2 KP, 3 easting, 4 northing, 5 elevation, 6 heading, 7 point
     ''' count, then X,Y pairs from field 8. Returns False unless all three origin values parse and
-    ''' the count is above zero.
+    ''' the count is above zero; NoPoints then comes back as the number of pairs read.
     ''' </summary>
     Public Function ParseMcs(InputLine As String, ByRef iDate As String, ByRef iTime As String, ByRef KP As Double,
                                 ByRef Origin As Point3D, ByRef Heading As Double, ByRef NoPoints As Integer,
@@ -45,7 +45,9 @@ Module Functions
         Dim pX As Double
         Dim pY As Double
 
-        ' Parse first part of line with general information
+        ' Parse first part of line with general information; a blank line or one without a time
+        ' field is not a measurement.
+        If MlineSplit.Count < 2 Then Return False
         iDate = MlineSplit(0) ' date
         iTime = MlineSplit(1) ' time mcs 
         Try
@@ -91,8 +93,8 @@ Module Functions
         If iX And iY And iZ Then
 
             If NoPoints > 0 Then
-                ' Points is reallocated on every call, so the caller's array always has exactly
-                ' NoPoints slots.
+                ' Points is reallocated on every call with a slot for each declared point; only the
+                ' first k, the pairs that parse, are filled.
                 ReDim Points(NoPoints - 1)
                 Dim k As Integer = 0
                 ' Stopping at Count - 2 keeps i + 1 inside the array. A pair that fails to parse
@@ -110,6 +112,7 @@ Module Functions
                     End Try
                 Next
 
+                NoPoints = k
                 Return True
             Else
                 Return False

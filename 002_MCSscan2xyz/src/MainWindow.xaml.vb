@@ -219,9 +219,9 @@ Class MainWindow
                             Header += Origin.X.ToString("0.000") & "," & Origin.Y.ToString("0.000") & "," & Origin.Z.ToString("0.000") & ","
                             Header += Heading.ToString("0.000") + "," & Points(j).X.ToString("0.000") + "," & Points(j).Y.ToString("0.000") + ","
                             Header += i & "," & j + 1 & "," & RBearing.X.ToString("0.000") & "," & RBearing.Y.ToString("0.000") & ","
-                            ' Depth is origin elevation plus the point's Y, written with a leading
-                            ' minus, e.g. 2.5 and 10 give "-12.500".
-                            Header += "-" & (Origin.Z + Points(j).Y).ToString("0.000") & vbNewLine
+                            ' Depth is origin elevation plus the point's Y with its sign changed, e.g.
+                            ' 2.5 and 10 give "-12.500".
+                            Header += (-(Origin.Z + Points(j).Y)).ToString("0.000") & vbNewLine
                             writer.Write(Header)
                         Next
                     Else
@@ -253,6 +253,13 @@ Class MainWindow
         BtCsvPath.IsEnabled = True
         BtXyzPath.IsEnabled = True
         BtConvert.IsEnabled = True
+        ' A conversion that stopped on an error, or skipped lines it could not read, is reported
+        ' rather than passing for a complete output.
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(Me, "Conversion stopped: " & e.Error.Message, Title, MessageBoxButton.OK, MessageBoxImage.Error)
+        ElseIf BgwErrors Then
+            MessageBox.Show(Me, "Some input lines could not be read and were skipped.", Title, MessageBoxButton.OK, MessageBoxImage.Warning)
+        End If
     End Sub
 
     ''' <summary>
@@ -305,7 +312,7 @@ Class MainWindow
                             RBearing = EMath.RangeBearing(Origin.X, Origin.Y, Points(j).X, EchoAngle, True)
 
                             Header = RBearing.X.ToString("0.000") & "," & RBearing.Y.ToString("0.000") & ","
-                            Header += "-" & (Origin.Z + Points(j).Y).ToString("0.000") & vbNewLine
+                            Header += (-(Origin.Z + Points(j).Y)).ToString("0.000") & vbNewLine
                             writer.Write(Header)
                         Next
                     Else
