@@ -8,7 +8,7 @@ Public Class Projection
     ''' read-only. A Projection therefore keeps its values once returned.
     ''' </summary>
     Private iMethod As String
-    Private UffName As String
+    Private iName As String
     Private iLatF As Double
     Private iLat1 As Double
     Private iLat2 As Double
@@ -92,7 +92,7 @@ Public Class Projection
     '''<summary>Name of the projection/transformation method</summary>
     Public ReadOnly Property Name() As String
         Get
-            Return UffName
+            Return iName
         End Get
     End Property
 
@@ -111,7 +111,7 @@ Public Class Projection
         iK0 = 0.9996
         iXf = 500000
         iYf = 0
-        UffName = "nd"
+        iName = "nd"
     End Sub
 
     ''' <summary>
@@ -147,7 +147,7 @@ Public Class Projection
             .iYf = 10000000   'Southern hemisphere
             If .iHemisphere Then .iYf = 0   'Northern hemisphere
             ' The name uses the zone after validation, for example "U.T.M. Zone 31 North".
-            .UffName = "U.T.M. Zone " & .iUTMZone & If(.iHemisphere, " North", " South")
+            .iName = "U.T.M. Zone " & .iUTMZone & If(.iHemisphere, " North", " South")
         End With
         Return EstUTM
     End Function
@@ -182,7 +182,7 @@ Public Class Projection
             .iK0 = OriginScale
             .iXf = FalseEasting
             .iYf = FalseNorthing
-            .UffName = Name
+            .iName = Name
         End With
         Return EstTMerc
     End Function
@@ -210,7 +210,7 @@ Public Class Projection
             .iK0 = OriginScale
             .iXf = FalseEasting
             .iYf = FalseNorthing
-            .UffName = Name
+            .iName = Name
         End With
         Return EstMerc
     End Function
@@ -240,7 +240,7 @@ Public Class Projection
             .iK0 = OriginScale
             .iXf = FalseEasting
             .iYf = FalseNorthing
-            .UffName = Name
+            .iName = Name
         End With
         Return EstLCC1
     End Function
@@ -271,7 +271,7 @@ Public Class Projection
             .iK0 = 1
             .iXf = FalseEasting
             .iYf = FalseNorthing
-            .UffName = Name
+            .iName = Name
         End With
         Return EstLCC2
     End Function

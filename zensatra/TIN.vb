@@ -91,12 +91,12 @@ Public Class TIN
     Public Sub New(ByVal FileName As String)
         Dim dnt As Int32
 
-        Dim VerticeAssignment As Int32
-        Dim UpVertice As Int32
+        Dim UpCandidate As Int32
+        Dim LeftCandidate As Int32
 
-        Dim UpTriangleID As Int32
-        Dim LeftTriangleID As Int32
-        Dim RightTriangleID As Int32
+        Dim UpLineID As Int32
+        Dim LeftLineID As Int32
+        Dim RightLineID As Int32
         Dim TriBuff As TriangleIDs
         Dim OldV3 As Int32
 
@@ -111,8 +111,8 @@ Public Class TIN
 
             dnt = BStr.ReadInt32
             HdrPntCount = BStr.ReadInt32
-            Dim tmpp As Point3D
-            Dim tmpp2 As Point3D
+            Dim LineStart As Point3D
+            Dim LineEnd As Point3D
 
             For i = 0 To 19
                 dnt = BStr.ReadInt32
@@ -185,16 +185,16 @@ Public Class TIN
                 End If
                 ClLines(i).SegStat = SegmentStatus.NotDefined
                 If i = 0 Then
-                    tmpp = ClPoints(ClLines(0).V1)
-                    tmpp2 = ClPoints(ClLines(0).V2)
-                    AvgLineLenght = EMath.Distance(tmpp, tmpp2, False)
+                    LineStart = ClPoints(ClLines(0).V1)
+                    LineEnd = ClPoints(ClLines(0).V2)
+                    AvgLineLenght = EMath.Distance(LineStart, LineEnd, False)
 
                 Else
-                    tmpp = ClPoints(ClLines(i).V1)
-                    tmpp2 = ClPoints(ClLines(i).V2)
+                    LineStart = ClPoints(ClLines(i).V1)
+                    LineEnd = ClPoints(ClLines(i).V2)
                     ' A running halving average rather than a true mean, so later lines weigh more;
                     ' lengths 2, 4, 6 give 3 and then 4.5, not 4. With no lines it stays 0.
-                    AvgLineLenght = (AvgLineLenght + EMath.Distance(tmpp, tmpp2, False)) / 2
+                    AvgLineLenght = (AvgLineLenght + EMath.Distance(LineStart, LineEnd, False)) / 2
                 End If
             Next
             ' Each iteration only writes lines whose V1 equals its own point index, so no two threads
@@ -218,84 +218,84 @@ Public Class TIN
             ' Legge i triangoli
             ReDim ClTriangles(HdrTrglCount - 1)
             For T = 0 To HdrTrglCount - 1
-                UpTriangleID = Int32.MinValue
-                LeftTriangleID = Int32.MinValue
-                RightTriangleID = Int32.MinValue
+                UpLineID = Int32.MinValue
+                LeftLineID = Int32.MinValue
+                RightLineID = Int32.MinValue
 
                 ' Takes the first line not yet shared by two triangles, finds a line sharing its V2 to
                 ' get the third vertex, then the line closing V1 to V3.
-                For VerticeAssignment = 0 To HdrLineCount - 1
-                    If ClLines(VerticeAssignment).SegStat <> SegmentStatus.SecondAssigned Then
+                For UpCandidate = 0 To HdrLineCount - 1
+                    If ClLines(UpCandidate).SegStat <> SegmentStatus.SecondAssigned Then
                         ' Each candidate line starts its search afresh, with no third vertex yet.
-                        LeftTriangleID = Int32.MinValue
-                        RightTriangleID = Int32.MinValue
+                        LeftLineID = Int32.MinValue
+                        RightLineID = Int32.MinValue
                         TriBuff.V3 = -1
-                        UpTriangleID = VerticeAssignment
-                        TriBuff.V1 = ClLines(VerticeAssignment).V1
-                        TriBuff.V2 = ClLines(VerticeAssignment).V2
+                        UpLineID = UpCandidate
+                        TriBuff.V1 = ClLines(UpCandidate).V1
+                        TriBuff.V2 = ClLines(UpCandidate).V2
                         ' A line that already holds one triangle needs a third vertex other than that
                         ' triangle's.
                         OldV3 = -1
-                        If ClLines(VerticeAssignment).SegStat = SegmentStatus.FirstAssigned Then
-                            With ClTriangles(ClLines(VerticeAssignment).T1)
+                        If ClLines(UpCandidate).SegStat = SegmentStatus.FirstAssigned Then
+                            With ClTriangles(ClLines(UpCandidate).T1)
                                 OldV3 = .V1 + .V2 + .V3 - TriBuff.V1 - TriBuff.V2
                             End With
                         End If
 
-                        For UpVertice = 0 To HdrLineCount - 1
-                            If ClLines(UpVertice).V1 = ClLines(UpTriangleID).V2 AndAlso UpVertice <> VerticeAssignment AndAlso ClLines(UpVertice).V2 <> OldV3 Then
+                        For LeftCandidate = 0 To HdrLineCount - 1
+                            If ClLines(LeftCandidate).V1 = ClLines(UpLineID).V2 AndAlso LeftCandidate <> UpCandidate AndAlso ClLines(LeftCandidate).V2 <> OldV3 Then
 
-                                LeftTriangleID = UpVertice
-                                TriBuff.V3 = ClLines(UpVertice).V2
+                                LeftLineID = LeftCandidate
+                                TriBuff.V3 = ClLines(LeftCandidate).V2
                             End If
-                            If ClLines(UpVertice).V2 = ClLines(UpTriangleID).V2 AndAlso UpVertice <> VerticeAssignment AndAlso ClLines(UpVertice).V1 <> OldV3 Then
+                            If ClLines(LeftCandidate).V2 = ClLines(UpLineID).V2 AndAlso LeftCandidate <> UpCandidate AndAlso ClLines(LeftCandidate).V1 <> OldV3 Then
 
-                                LeftTriangleID = UpVertice
-                                TriBuff.V3 = ClLines(UpVertice).V1
+                                LeftLineID = LeftCandidate
+                                TriBuff.V3 = ClLines(LeftCandidate).V1
                             End If
 
-                            For VerticeRight = 0 To HdrLineCount - 1
-                                If (ClLines(VerticeRight).V1 = TriBuff.V1 And ClLines(VerticeRight).V2 = TriBuff.V3) Then
-                                    RightTriangleID = VerticeRight
+                            For RightCandidate = 0 To HdrLineCount - 1
+                                If (ClLines(RightCandidate).V1 = TriBuff.V1 And ClLines(RightCandidate).V2 = TriBuff.V3) Then
+                                    RightLineID = RightCandidate
                                     Exit For
                                 End If
-                                If (ClLines(VerticeRight).V1 = TriBuff.V3 And ClLines(VerticeRight).V2 = TriBuff.V1) Then
-                                    RightTriangleID = VerticeRight
+                                If (ClLines(RightCandidate).V1 = TriBuff.V3 And ClLines(RightCandidate).V2 = TriBuff.V1) Then
+                                    RightLineID = RightCandidate
                                     Exit For
                                 End If
                             Next
 
                             ' Stops trying other candidate lines at V2 as soon as a closing line is
                             ' found, so the last match above decides V3.
-                            If RightTriangleID > Int32.MinValue Then Exit For
+                            If RightLineID > Int32.MinValue Then Exit For
                         Next
 
                         ' The triangle is registered on its three lines only when all three were
                         ' found; a line moves to SecondAssigned on its second triangle and is then
                         ' skipped.
-                        If LeftTriangleID > Int32.MinValue And RightTriangleID > Int32.MinValue Then
-                            If ClLines(UpTriangleID).SegStat = SegmentStatus.NotDefined Then
-                                ClLines(UpTriangleID).T1 = T
-                                ClLines(UpTriangleID).SegStat = SegmentStatus.FirstAssigned
+                        If LeftLineID > Int32.MinValue And RightLineID > Int32.MinValue Then
+                            If ClLines(UpLineID).SegStat = SegmentStatus.NotDefined Then
+                                ClLines(UpLineID).T1 = T
+                                ClLines(UpLineID).SegStat = SegmentStatus.FirstAssigned
                             Else
-                                ClLines(UpTriangleID).T2 = T
-                                ClLines(UpTriangleID).SegStat = SegmentStatus.SecondAssigned
+                                ClLines(UpLineID).T2 = T
+                                ClLines(UpLineID).SegStat = SegmentStatus.SecondAssigned
                             End If
 
-                            If ClLines(LeftTriangleID).SegStat = SegmentStatus.NotDefined Then
-                                ClLines(LeftTriangleID).T1 = T
-                                ClLines(LeftTriangleID).SegStat = SegmentStatus.FirstAssigned
+                            If ClLines(LeftLineID).SegStat = SegmentStatus.NotDefined Then
+                                ClLines(LeftLineID).T1 = T
+                                ClLines(LeftLineID).SegStat = SegmentStatus.FirstAssigned
                             Else
-                                ClLines(LeftTriangleID).T2 = T
-                                ClLines(LeftTriangleID).SegStat = SegmentStatus.SecondAssigned
+                                ClLines(LeftLineID).T2 = T
+                                ClLines(LeftLineID).SegStat = SegmentStatus.SecondAssigned
                             End If
 
-                            If ClLines(RightTriangleID).SegStat = SegmentStatus.NotDefined Then
-                                ClLines(RightTriangleID).T1 = T
-                                ClLines(RightTriangleID).SegStat = SegmentStatus.FirstAssigned
+                            If ClLines(RightLineID).SegStat = SegmentStatus.NotDefined Then
+                                ClLines(RightLineID).T1 = T
+                                ClLines(RightLineID).SegStat = SegmentStatus.FirstAssigned
                             Else
-                                ClLines(RightTriangleID).T2 = T
-                                ClLines(RightTriangleID).SegStat = SegmentStatus.SecondAssigned
+                                ClLines(RightLineID).T2 = T
+                                ClLines(RightLineID).SegStat = SegmentStatus.SecondAssigned
                             End If
                             Exit For
                         End If
@@ -304,7 +304,7 @@ Public Class TIN
 
                 ' No line could take another triangle, so the file holds no more than those found, and
                 ' lookups see only them.
-                If LeftTriangleID = Int32.MinValue OrElse RightTriangleID = Int32.MinValue Then
+                If LeftLineID = Int32.MinValue OrElse RightLineID = Int32.MinValue Then
                     HdrTrglCount = T
                     Exit For
                 End If
@@ -350,19 +350,19 @@ Public Class TIN
     ''' </summary>
     Public Function GetTriangleByPoint(ByVal RefPoint As Point3D, ByRef ResultTriangle As Triangle) As Boolean
         Dim TriangleID As Integer
-        Dim i As Triangle
+        Dim FoundTriangle As Triangle
 
-        Dim bol As New Boolean
+        Dim Found As Boolean
 
         For TriangleID = 0 To HdrTrglCount - 1
             If DtmFunctions.IsPointInsideTriangle(GetTriangleByID(TriangleID), RefPoint) Then
-                i = GetTriangleByID(TriangleID)
-                bol = True
+                FoundTriangle = GetTriangleByID(TriangleID)
+                Found = True
                 Exit For
             End If
         Next
-        If bol = True Then
-            ResultTriangle = i
+        If Found = True Then
+            ResultTriangle = FoundTriangle
             Return True
         Else
             ResultTriangle = Nothing
