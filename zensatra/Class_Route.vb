@@ -154,7 +154,7 @@ Public Class Class_Route
         Dim I As Integer
         Dim CurrLine As String
         Dim RouteArray(3, 0) As String
-        Dim NewLine As String
+        Dim LastLine As String
         Dim MS As System.IO.MemoryStream
         Dim Str As System.IO.StreamReader
         Dim UTF8 As New System.Text.UTF8Encoding()
@@ -187,38 +187,38 @@ Public Class Class_Route
             End If
         End Using
         CurrLine = "P,X,Y,"
-        NewLine = CurrLine
+        LastLine = CurrLine
         Using StReader As New System.IO.StreamReader(MS)
             ' Reading stops at end of stream or once the last line read is empty.
             Do While CurrLine <> "" And Not StReader.EndOfStream
                 CurrLine = StReader.ReadLine
                 ' A line equal to the one before is dropped. The nested checks drop up to five
                 ' repeats in a row; a sixth identical line is kept.
-                If CurrLine = NewLine Then
+                If CurrLine = LastLine Then
                     CurrLine = StReader.ReadLine
-                    If CurrLine = NewLine Then
+                    If CurrLine = LastLine Then
                         CurrLine = StReader.ReadLine
-                        If CurrLine = NewLine Then
+                        If CurrLine = LastLine Then
                             CurrLine = StReader.ReadLine
-                            If CurrLine = NewLine Then
+                            If CurrLine = LastLine Then
                                 CurrLine = StReader.ReadLine
-                                If CurrLine = NewLine Then
+                                If CurrLine = LastLine Then
                                     CurrLine = StReader.ReadLine
-                                    NewLine = CurrLine
+                                    LastLine = CurrLine
                                 Else
-                                    NewLine = CurrLine
+                                    LastLine = CurrLine
                                 End If
                             Else
-                                NewLine = CurrLine
+                                LastLine = CurrLine
                             End If
                         Else
-                            NewLine = CurrLine
+                            LastLine = CurrLine
                         End If
                     Else
-                        NewLine = CurrLine
+                        LastLine = CurrLine
                     End If
                 Else
-                    NewLine = CurrLine
+                    LastLine = CurrLine
                 End If
                 ' A blank line, or the end of the file reached while dropping repeats, ends the
                 ' route.
@@ -253,37 +253,37 @@ Public Class Class_Route
         LineCount = -1
         ' A first line reading exactly P,X,Y matches this seed and is dropped as if it were a
         ' repeat.
-        Dim NewLine As String = "P,X,Y"
-        CurLine = NewLine
+        Dim LastLine As String = "P,X,Y"
+        CurLine = LastLine
         ' Disposing the reader also closes RouteStream, so the caller cannot reuse it afterwards.
         Using StReader As New System.IO.StreamReader(RouteStream)
             Do Until CurLine = "" Or StReader.EndOfStream
                 CurLine = StReader.ReadLine
-                If CurLine = NewLine Then
+                If CurLine = LastLine Then
                     CurLine = StReader.ReadLine
-                    If CurLine = NewLine Then
+                    If CurLine = LastLine Then
                         CurLine = StReader.ReadLine
-                        If CurLine = NewLine Then
+                        If CurLine = LastLine Then
                             CurLine = StReader.ReadLine
-                            If CurLine = NewLine Then
+                            If CurLine = LastLine Then
                                 CurLine = StReader.ReadLine
-                                If CurLine = NewLine Then
+                                If CurLine = LastLine Then
                                     CurLine = StReader.ReadLine
-                                    NewLine = CurLine
+                                    LastLine = CurLine
                                 Else
-                                    NewLine = CurLine
+                                    LastLine = CurLine
                                 End If
                             Else
-                                NewLine = CurLine
+                                LastLine = CurLine
                             End If
                         Else
-                            NewLine = CurLine
+                            LastLine = CurLine
                         End If
                     Else
-                        NewLine = CurLine
+                        LastLine = CurLine
                     End If
                 Else
-                    NewLine = CurLine
+                    LastLine = CurLine
                 End If
                 If CurLine = "" Then Exit Do
                 LineCount += 1
@@ -382,7 +382,7 @@ Public Class Class_Route
         Dim PointBefore As RoutePointInfo
         Dim PointAfter As Point3D
         Dim HorizDist As Double
-        Dim MaxX As Double
+        Dim ArcRadius As Double
         Dim AzimuthHorizDist As Double
         Dim Direction As Boolean
         'Controllo l'integrita del primo e dell'ultimo punto e degli archi ( P - A - P)
@@ -411,9 +411,7 @@ Public Class Class_Route
         Provider.NumberGroupSeparator = "'"
         Dim NewElement As String
         Dim NumElement As Integer
-        Dim NumPoint As Integer
         NumElement = 0
-        NumPoint = 0
         OldPoint.X = Double.Parse(RouteArray(1, 0), Provider)
         OldPoint.Y = Double.Parse(RouteArray(2, 0), Provider)
         OldPoint.FKP = 0.0R
@@ -518,9 +516,8 @@ Public Class Class_Route
                     PointBefore.Y = Double.Parse(RouteArray(2, J), Provider)
                     PointAfter.X = Double.Parse(RouteArray(1, J + 1), Provider)
                     PointAfter.Y = Double.Parse(RouteArray(2, J + 1), Provider)
-                    ' This local MaxX holds the radius from column 3. It hides the bounding-box
-                    ' field of the same name, which only CalculateRanges sets.
-                    MaxX = Double.Parse(RouteArray(3, J), Provider)
+                    ' The radius comes from column 3.
+                    ArcRadius = Double.Parse(RouteArray(3, J), Provider)
                     ' TSA is the direction from the intersection point back to the previous point.
                     ' TSI is the direction from the next point to the intersection point. Both
                     ' come from Atan2, in radians.
@@ -540,7 +537,7 @@ Public Class Class_Route
                     Dim HorizDist1 As Double
                     ' Tangent length back along each leg is R·tan(π/2 − Teta/2). Legs at a right
                     ' angle (Teta = π/2) with radius 50 give 50.
-                    HorizDist1 = Math.Tan(Math.PI / 2.0R - Teta / 2.0R) * MaxX
+                    HorizDist1 = Math.Tan(Math.PI / 2.0R - Teta / 2.0R) * ArcRadius
                     HorizDist2 = Math.Sqrt((PointBefore.X - OldPoint.X) ^ 2 + (PointBefore.Y - OldPoint.Y) ^ 2)
                     ' The entry tangent point must fall between the previous point and the
                     ' intersection point, otherwise the geometry cannot be built.
@@ -581,7 +578,7 @@ Public Class Class_Route
                     ReDim Preserve RoutePoints(NumElement)
                     ReDim Preserve Seg(NumElement - 1)
                     Seg(NumElement - 1).IsLine = False
-                    Seg(NumElement - 1).Radious = MaxX
+                    Seg(NumElement - 1).Radious = ArcRadius
                     ' Bend direction comes from the leg angles; the arc is then built the same way
                     ' as for an A row.
                     Seg(NumElement - 1).IsBendLeft = Direction
@@ -658,17 +655,17 @@ Public Class Class_Route
 
         Dim CenterX As Double
         Dim CenterY As Double
-        Dim SAX As Double
-        Dim SAY As Double
-        Dim TempX As Double
-        Dim TempY As Double
-        Dim TempT As Double
+        Dim StartX As Double
+        Dim StartY As Double
+        Dim LengthGap As Double
+        Dim EndY As Double
+        Dim EndX As Double
         Dim SBCST As Double
         Dim SBC As Double
         ' One candidate per segment. OnSegment defaults to Before (0), so a segment that no branch
         ' marks Between stays out of the search.
         Dim Results(SegmentCount - 1) As ProjectionResults
-        Dim SegMult As Double
+        Dim LengthTolerance As Double
         Dim AreaResult As Double
         Dim TsaCC As Double
         Dim ClosestDist As Double
@@ -691,41 +688,41 @@ Public Class Class_Route
         Dim TangentPoint As Point3D
 
         ' Absolute tolerance, in radians, for the angle-sum test on arcs.
-        Const Zero As Double = 0.000000001
+        Const AngleTolerance As Double = 0.000000001
         ' Tolerance, in coordinate units, for the distance-sum test on lines.
-        SegMult = 0.000001
+        LengthTolerance = 0.000001
         Dim I As Integer
         For I = 0 To Me.SegmentCount - 1
             If Seg(I).IsLine Then
                 'This section runs only for Straight Line segments
-                SAX = Seg(I).StartPoint.X
-                SAY = Seg(I).StartPoint.Y
-                TempT = Seg(I).EndPoint.X
-                TempY = Seg(I).EndPoint.Y
+                StartX = Seg(I).StartPoint.X
+                StartY = Seg(I).StartPoint.Y
+                EndX = Seg(I).EndPoint.X
+                EndY = Seg(I).EndPoint.Y
                 ' RightLeft is the signed offset of the data point across the line, divided by the
                 ' squared length. Stepping it back along the normal gives the foot of the
                 ' perpendicular. For segment (0,0)-(10,0) and point (4,3), RightLeft = -0.3 and
                 ' the foot is (4,0).
-                RightLeft = ((TempY - SAY) * (DataPointX - SAX) - (TempT - SAX) * (DataPointY - SAY)) / _
-                    (((TempY - SAY) ^ 2) + ((TempT - SAX) ^ 2))
-                Results(I).X = DataPointX - (RightLeft * (TempY - SAY))
-                Results(I).Y = DataPointY + (RightLeft * (TempT - SAX))
+                RightLeft = ((EndY - StartY) * (DataPointX - StartX) - (EndX - StartX) * (DataPointY - StartY)) / _
+                    (((EndY - StartY) ^ 2) + ((EndX - StartX) ^ 2))
+                Results(I).X = DataPointX - (RightLeft * (EndY - StartY))
+                Results(I).Y = DataPointY + (RightLeft * (EndX - StartX))
                 'Computes the chordal length from the start point to the projected point
-                PBC = EMath.Distance(SAX, SAY, Results(I).X, Results(I).Y)
+                PBC = EMath.Distance(StartX, StartY, Results(I).X, Results(I).Y)
                 'Computes the distance from the data point to the projected point
                 TSC = EMath.Distance(Results(I).X, Results(I).Y, DataPointX, DataPointY)
                 CPC = Seg(I).Length
 
                 'Computes the distance from the projected point and the start point of the segment
-                Az1 = EMath.Distance(Results(I).X, Results(I).Y, SAX, SAY)
+                Az1 = EMath.Distance(Results(I).X, Results(I).Y, StartX, StartY)
                 'Computes the distance from the projected point and the end point of the segment
-                Az2 = EMath.Distance(Results(I).X, Results(I).Y, TempT, TempY)
+                Az2 = EMath.Distance(Results(I).X, Results(I).Y, EndX, EndY)
                 ' The foot lies on the segment when its distances to both ends add up to the
-                ' segment length within SegMult. Foot (4,0) gives 4 + 6 = 10, foot (12,0) gives 12
-                ' + 2 = 14.
-                TempX = Math.Abs(CPC - (Az1 + Az2))
-                'tempx is the differencence ((start to projected point) + (projected point to end) - the length of the segment
-                If TempX < SegMult Then
+                ' segment length within LengthTolerance. Foot (4,0) gives 4 + 6 = 10, foot (12,0)
+                ' gives 12 + 2 = 14.
+                LengthGap = Math.Abs(CPC - (Az1 + Az2))
+                'LengthGap is the differencence ((start to projected point) + (projected point to end) - the length of the segment
+                If LengthGap < LengthTolerance Then
                     Results(I).OnSegment = PointPosition.Between
                     Results(I).KP = Seg(I).StartPoint.FKP + PBC
                 Else
@@ -767,7 +764,7 @@ Public Class Class_Route
                 End If
                 ' DCC takes its sign from comparing the bearing end-to-start with the bearing
                 ' data-point-to-foot. Negative means left, as documented above.
-                Az1 = Math.Atan2(SAY - TempY, SAX - TempT)
+                Az1 = Math.Atan2(StartY - EndY, StartX - EndX)
                 Az2 = Math.Atan2(Results(I).Y - DataPointY, Results(I).X - DataPointX)
                 If EMath.AngleFit2pi(Az2 - Az1, False) > 0.0R Then
                     Results(I).DCC = -TSC
@@ -777,16 +774,16 @@ Public Class Class_Route
 
             ElseIf Not Seg(I).IsLine Then
 
-                SAX = Seg(I).StartPoint.X
-                SAY = Seg(I).StartPoint.Y
-                TempT = Seg(I).EndPoint.X
-                TempY = Seg(I).EndPoint.Y
+                StartX = Seg(I).StartPoint.X
+                StartY = Seg(I).StartPoint.Y
+                EndX = Seg(I).EndPoint.X
+                EndY = Seg(I).EndPoint.Y
                 CenterX = Seg(I).CenterPoint.X
                 CenterY = Seg(I).CenterPoint.Y
                 ' oSB, SA and PointSB are the directions from the arc centre to the start, the end
                 ' and the data point.
-                oSB = Math.Atan2(SAY - CenterY, SAX - CenterX)
-                SA = Math.Atan2(TempY - CenterY, TempT - CenterX)
+                oSB = Math.Atan2(StartY - CenterY, StartX - CenterX)
+                SA = Math.Atan2(EndY - CenterY, EndX - CenterX)
                 PointSB = Math.Atan2(DataPointY - CenterY, DataPointX - CenterX)
 
                 '' dimostrazioni di presenza dell'angolo sull'arco
@@ -800,7 +797,7 @@ Public Class Class_Route
                 ' Within the sweep, the foot lies on the circle along PointSB. Its chainage is
                 ' start FKP plus R times the angle from the start, so radius 200 and 0.25 rad add
                 ' 50.
-                If SBCST < Zero Then
+                If SBCST < AngleTolerance Then
                     'point within the arc 
                     'raggio dal centro al punto BX
                     RightLeft = Seg(I).Radious
@@ -817,7 +814,7 @@ Public Class Class_Route
                         Results(I).X = polarBX.X
                         Results(I).Y = polarBX.Y
                     End If
-                    'fissare il KP del BX, Il KP del BX = KP first arc (SAX-BX) + KP dell'angolo
+                    'fissare il KP del BX, Il KP del BX = KP first arc (StartX-BX) + KP dell'angolo
                     Results(I).KP = Seg(I).StartPoint.FKP + RightLeft * Math.Abs(TsbTsa)
 
                     'vedere se il punto è Right Or Left dell'arco 
@@ -853,16 +850,16 @@ Public Class Class_Route
                             'first segment must find his 90 degree tangent Line
                             'Find the segments Az of the extrapolated line
 
-                            TangentPoint = EMath.RangeBearing(SAX, SAY, 1000.0R, EMath.AngleFit2pi(oSB - Math.PI / 2.0R, True), True)
-                            SBC = Math.Atan2(SAY - TangentPoint.Y, SAX - TangentPoint.X)
+                            TangentPoint = EMath.RangeBearing(StartX, StartY, 1000.0R, EMath.AngleFit2pi(oSB - Math.PI / 2.0R, True), True)
+                            SBC = Math.Atan2(StartY - TangentPoint.Y, StartX - TangentPoint.X)
                             PointCX = Math.Atan2(DataPointY - TangentPoint.Y, DataPointX - TangentPoint.X)
                             SBD = EMath.AngleFit2pi(PointCX - SBC, False)
-                            AreaResult = ((SAY - TangentPoint.Y) * (DataPointX - TangentPoint.X) - (SAX - TangentPoint.X) * (DataPointY - TangentPoint.Y)) / ((SAY - TangentPoint.Y) ^ 2 + (SAX - TangentPoint.X) ^ 2)
-                            Results(I).X = DataPointX - AreaResult * (SAY - TangentPoint.Y)
-                            Results(I).Y = DataPointY + AreaResult * (SAX - TangentPoint.X)
+                            AreaResult = ((StartY - TangentPoint.Y) * (DataPointX - TangentPoint.X) - (StartX - TangentPoint.X) * (DataPointY - TangentPoint.Y)) / ((StartY - TangentPoint.Y) ^ 2 + (StartX - TangentPoint.X) ^ 2)
+                            Results(I).X = DataPointX - AreaResult * (StartY - TangentPoint.Y)
+                            Results(I).Y = DataPointY + AreaResult * (StartX - TangentPoint.X)
                             ' Chainage before the start is negative: minus the distance from the
                             ' start to the foot.
-                            Results(I).KP = -EMath.Distance(SAX, SAY, Results(I).X, Results(I).Y)
+                            Results(I).KP = -EMath.Distance(StartX, StartY, Results(I).X, Results(I).Y)
                             Results(I).DCC = EMath.Distance(Results(I).X, Results(I).Y, DataPointX, DataPointY)
                             If SBD > 0 Then Results(I).DCC = -Results(I).DCC
                             Results(I).OnSegment = PointPosition.Between
@@ -877,14 +874,14 @@ Public Class Class_Route
                             'Point on the line perpendicular to the last point of a 
                             'RIGHT Bend, the projections of this point falls within this segment
 
-                            TangentPoint = EMath.RangeBearing(TempT, TempY, 1000.0R, EMath.AngleFit2pi(SA - Math.PI / 2.0R, True), True)
-                            SBC = Math.Atan2(TangentPoint.Y - TempY, TangentPoint.X - TempT)
-                            PointCX = Math.Atan2(DataPointY - TempY, DataPointX - TempT)
+                            TangentPoint = EMath.RangeBearing(EndX, EndY, 1000.0R, EMath.AngleFit2pi(SA - Math.PI / 2.0R, True), True)
+                            SBC = Math.Atan2(TangentPoint.Y - EndY, TangentPoint.X - EndX)
+                            PointCX = Math.Atan2(DataPointY - EndY, DataPointX - EndX)
                             SBD = EMath.AngleFit2pi(PointCX - SBC, False)
-                            AreaResult = ((TangentPoint.Y - TempY) * (DataPointX - TempT) - (TangentPoint.X - TempT) * (DataPointY - TempY)) / ((TangentPoint.Y - TempY) ^ 2 + (TangentPoint.X - TempT) ^ 2)
-                            Results(I).X = DataPointX - AreaResult * (TangentPoint.Y - TempY)
-                            Results(I).Y = DataPointY + AreaResult * (TangentPoint.X - TempT)
-                            Results(I).KP = Seg(I).EndPoint.FKP + EMath.Distance(TempT, TempY, Results(I).X, Results(I).Y)
+                            AreaResult = ((TangentPoint.Y - EndY) * (DataPointX - EndX) - (TangentPoint.X - EndX) * (DataPointY - EndY)) / ((TangentPoint.Y - EndY) ^ 2 + (TangentPoint.X - EndX) ^ 2)
+                            Results(I).X = DataPointX - AreaResult * (TangentPoint.Y - EndY)
+                            Results(I).Y = DataPointY + AreaResult * (TangentPoint.X - EndX)
+                            Results(I).KP = Seg(I).EndPoint.FKP + EMath.Distance(EndX, EndY, Results(I).X, Results(I).Y)
                             Results(I).DCC = EMath.Distance(Results(I).X, Results(I).Y, DataPointX, DataPointY)
                             If SBD > 0 Then Results(I).DCC = -Results(I).DCC
                             Results(I).OnSegment = PointPosition.Between
@@ -899,14 +896,14 @@ Public Class Class_Route
                         If I = Me.SegmentCount - 1 Then
                             'Point on the line perpendicular to the last point of a 
                             'LEFT Bend, the projections of this point falls within this segment
-                            TangentPoint = EMath.RangeBearing(TempT, TempY, 1000.0R, EMath.AngleFit2pi(SA + Math.PI / 2.0R, True), True)
-                            SBC = Math.Atan2(TangentPoint.Y - TempY, TangentPoint.X - TempT)
-                            PointCX = Math.Atan2(DataPointY - TempY, DataPointX - TempT)
+                            TangentPoint = EMath.RangeBearing(EndX, EndY, 1000.0R, EMath.AngleFit2pi(SA + Math.PI / 2.0R, True), True)
+                            SBC = Math.Atan2(TangentPoint.Y - EndY, TangentPoint.X - EndX)
+                            PointCX = Math.Atan2(DataPointY - EndY, DataPointX - EndX)
                             SBD = EMath.AngleFit2pi(PointCX - SBC, False)
-                            AreaResult = ((TangentPoint.Y - TempY) * (DataPointX - TempT) - (TangentPoint.X - TempT) * (DataPointY - TempY)) / ((TangentPoint.Y - TempY) ^ 2 + (TangentPoint.X - TempT) ^ 2)
-                            Results(I).X = DataPointX - AreaResult * (TangentPoint.Y - TempY)
-                            Results(I).Y = DataPointY + AreaResult * (TangentPoint.X - TempT)
-                            Results(I).KP = Seg(I).EndPoint.FKP + EMath.Distance(TempT, TempY, Results(I).X, Results(I).Y)
+                            AreaResult = ((TangentPoint.Y - EndY) * (DataPointX - EndX) - (TangentPoint.X - EndX) * (DataPointY - EndY)) / ((TangentPoint.Y - EndY) ^ 2 + (TangentPoint.X - EndX) ^ 2)
+                            Results(I).X = DataPointX - AreaResult * (TangentPoint.Y - EndY)
+                            Results(I).Y = DataPointY + AreaResult * (TangentPoint.X - EndX)
+                            Results(I).KP = Seg(I).EndPoint.FKP + EMath.Distance(EndX, EndY, Results(I).X, Results(I).Y)
                             Results(I).DCC = EMath.Distance(Results(I).X, Results(I).Y, DataPointX, DataPointY)
 
                             If SBD > 0 Then Results(I).DCC = -Results(I).DCC
@@ -923,14 +920,14 @@ Public Class Class_Route
                             'first segment must find his 90 degree tangent Line
                             'Find the segments Az of the extrapolated line
 
-                            TangentPoint = EMath.RangeBearing(SAX, SAY, 1000.0R, EMath.AngleFit2pi(oSB + Math.PI / 2.0R, True), True)
-                            SBC = Math.Atan2(SAY - TangentPoint.Y, SAX - TangentPoint.X)
+                            TangentPoint = EMath.RangeBearing(StartX, StartY, 1000.0R, EMath.AngleFit2pi(oSB + Math.PI / 2.0R, True), True)
+                            SBC = Math.Atan2(StartY - TangentPoint.Y, StartX - TangentPoint.X)
                             PointCX = Math.Atan2(DataPointY - TangentPoint.Y, DataPointX - TangentPoint.X)
                             SBD = EMath.AngleFit2pi(PointCX - SBC, False)
-                            AreaResult = ((SAY - TangentPoint.Y) * (DataPointX - TangentPoint.X) - (SAX - TangentPoint.X) * (DataPointY - TangentPoint.Y)) / ((SAY - TangentPoint.Y) ^ 2 + (SAX - TangentPoint.X) ^ 2)
-                            Results(I).X = DataPointX - AreaResult * (SAY - TangentPoint.Y)
-                            Results(I).Y = DataPointY + AreaResult * (SAX - TangentPoint.X)
-                            Results(I).KP = -EMath.Distance(SAX, SAY, Results(I).X, Results(I).Y)
+                            AreaResult = ((StartY - TangentPoint.Y) * (DataPointX - TangentPoint.X) - (StartX - TangentPoint.X) * (DataPointY - TangentPoint.Y)) / ((StartY - TangentPoint.Y) ^ 2 + (StartX - TangentPoint.X) ^ 2)
+                            Results(I).X = DataPointX - AreaResult * (StartY - TangentPoint.Y)
+                            Results(I).Y = DataPointY + AreaResult * (StartX - TangentPoint.X)
+                            Results(I).KP = -EMath.Distance(StartX, StartY, Results(I).X, Results(I).Y)
                             Results(I).DCC = EMath.Distance(Results(I).X, Results(I).Y, DataPointX, DataPointY)
                             If SBD > 0 Then Results(I).DCC = -Results(I).DCC
                             Results(I).OnSegment = PointPosition.Between
