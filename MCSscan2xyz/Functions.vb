@@ -37,8 +37,7 @@ Module Functions
                                 ByRef Origin As Point3D, ByRef Heading As Double, ByRef NoPoints As Integer,
                                 ByRef Points() As Point3D) As Boolean
 
-        Dim Mline As String = InputLine
-        Dim MlineSplit() As String = Mline.Split(","c)
+        Dim MlineSplit() As String = InputLine.Split(","c)
         Dim iX As Boolean
         Dim iY As Boolean
         Dim iZ As Boolean

@@ -29,12 +29,11 @@ Class MainWindow
     End Sub
 
     Private Sub MainWindow_Loaded(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles Me.Loaded
-        Dim AppFolder As String = My.Application.Info.DirectoryPath
         ' The icon is set only when the file exists, so a missing file leaves the default icon
         ' instead of throwing.
-        AppFolder = AppFolder + "\Resources\MoonStar1.ico"
-        If File.Exists(AppFolder) Then
-            Dim iconUri As New Uri(AppFolder)
+        Dim IconPath As String = My.Application.Info.DirectoryPath + "\Resources\MoonStar1.ico"
+        If File.Exists(IconPath) Then
+            Dim iconUri As New Uri(IconPath)
             Icon = New BitmapImage(iconUri)
         End If
 
@@ -108,10 +107,8 @@ Class MainWindow
     End Sub
 
     ' manage the way export structure is arranged
-    Private Sub CheckBox_Click(sender As Object, e As RoutedEventArgs) Handles FullExport.Click, XyzExport.Click
-        Dim CheckBox As RadioButton
-        CheckBox = CType(sender, RadioButton)
-        Dim rbName As String = CheckBox.Name
+    Private Sub ExportKind_Click(sender As Object, e As RoutedEventArgs) Handles FullExport.Click, XyzExport.Click
+        Dim rbName As String = CType(sender, RadioButton).Name
 
         ' If the clicked button ends up unchecked, the other one is checked, so exactly one export
         ' mode stays selected.
@@ -170,7 +167,6 @@ Class MainWindow
         Dim SelIn() As String = CType(e.Argument, String())
         Dim SelCsv As String = SelIn(0)
         Dim SelXyz As String = SelIn(1)
-        Dim FInfo As New FileInfo(SelCsv)
 
         BgwErrors = False
 
@@ -181,7 +177,7 @@ Class MainWindow
             Return
         End If
 
-        Dim Header As String = ""
+        Dim OutLine As String = ""
         Dim iDate As String = ""
         Dim iTime As String = ""
         Dim KP As Double
@@ -198,8 +194,8 @@ Class MainWindow
                 ' Skips the input header; that is why the loop ends at InputLines - 1 and i
                 ' numbers data lines from 1.
                 reader.ReadLine()
-                Header = "Date,Time,KP,Easting,Northing,Elevation,Heading,DeltaX,DeltaY,NoSection,NoPoint,PointX,PointY,PointZ" + vbNewLine
-                writer.Write(Header)
+                OutLine = "Date,Time,KP,Easting,Northing,Elevation,Heading,DeltaX,DeltaY,NoSection,NoPoint,PointX,PointY,PointZ" + vbNewLine
+                writer.Write(OutLine)
                 ' main loop
                 Dim i As Integer
                 For i = 1 To InputLines - 1
@@ -215,20 +211,20 @@ Class MainWindow
                             EchoAngle = EMath.BearingToAngle(EchoHeading)
                             RBearing = EMath.RangeBearing(Origin.X, Origin.Y, Points(j).X, EchoAngle, True)
 
-                            Header = iDate & "," & iTime & "," & KP.ToString("0.000") & ","
-                            Header += Origin.X.ToString("0.000") & "," & Origin.Y.ToString("0.000") & "," & Origin.Z.ToString("0.000") & ","
-                            Header += Heading.ToString("0.000") + "," & Points(j).X.ToString("0.000") + "," & Points(j).Y.ToString("0.000") + ","
-                            Header += i & "," & j + 1 & "," & RBearing.X.ToString("0.000") & "," & RBearing.Y.ToString("0.000") & ","
+                            OutLine = iDate & "," & iTime & "," & KP.ToString("0.000") & ","
+                            OutLine += Origin.X.ToString("0.000") & "," & Origin.Y.ToString("0.000") & "," & Origin.Z.ToString("0.000") & ","
+                            OutLine += Heading.ToString("0.000") + "," & Points(j).X.ToString("0.000") + "," & Points(j).Y.ToString("0.000") + ","
+                            OutLine += i & "," & j + 1 & "," & RBearing.X.ToString("0.000") & "," & RBearing.Y.ToString("0.000") & ","
                             ' Depth is origin elevation plus the point's Y with its sign changed, e.g.
                             ' 2.5 and 10 give "-12.500".
-                            Header += (-(Origin.Z + Points(j).Y)).ToString("0.000") & vbNewLine
-                            writer.Write(Header)
+                            OutLine += (-(Origin.Z + Points(j).Y)).ToString("0.000") & vbNewLine
+                            writer.Write(OutLine)
                         Next
                     Else
                         BgwErrors = True
                     End If
                     ' With 4 lines, i runs 1 to 3 and reports 25, 50 and 75.
-                    PercentageComplete = CInt(Math.Round((CDbl(i) / CDbl(InputLines)) * 100, 0))
+                    PercentageComplete = CInt(Math.Round(i / InputLines * 100, 0))
                     ' Reports only when the whole percentage rises, so the UI thread receives at
                     ' most 100 updates.
                     If PercentageComplete > PrevPercentage Then
@@ -271,7 +267,6 @@ Class MainWindow
         Dim SelIn() As String = CType(e.Argument, String())
         Dim SelCsv As String = SelIn(0)
         Dim SelXyz As String = SelIn(1)
-        Dim FInfo As New FileInfo(SelCsv)
 
         BgwErrors = False
 
@@ -282,7 +277,7 @@ Class MainWindow
             Return
         End If
 
-        Dim Header As String = ""
+        Dim OutLine As String = ""
         Dim iDate As String = ""
         Dim iTime As String = ""
         Dim KP As Double
@@ -311,15 +306,15 @@ Class MainWindow
                             EchoAngle = EMath.BearingToAngle(EchoHeading)
                             RBearing = EMath.RangeBearing(Origin.X, Origin.Y, Points(j).X, EchoAngle, True)
 
-                            Header = RBearing.X.ToString("0.000") & "," & RBearing.Y.ToString("0.000") & ","
-                            Header += (-(Origin.Z + Points(j).Y)).ToString("0.000") & vbNewLine
-                            writer.Write(Header)
+                            OutLine = RBearing.X.ToString("0.000") & "," & RBearing.Y.ToString("0.000") & ","
+                            OutLine += (-(Origin.Z + Points(j).Y)).ToString("0.000") & vbNewLine
+                            writer.Write(OutLine)
                         Next
                     Else
                         BgwErrors = True
                     End If
 
-                    PercentageComplete = CInt(Math.Round((CDbl(i) / CDbl(InputLines)) * 100, 0))
+                    PercentageComplete = CInt(Math.Round(i / InputLines * 100, 0))
                     If PercentageComplete > PrevPercentage Then
                         ' Must call worker2, the worker running this handler; reporting through
                         ' the other worker would not reach the bar.
