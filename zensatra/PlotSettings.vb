@@ -155,11 +155,11 @@ Public Class PlotSettings
                 If Track.HasElements Then
                     ' First throws when the section has no LineStyle, and that counts as a failed
                     ' load. Descendants searches at any depth.
-                    Simb = (From LineStyle As XElement In Track.Descendants("LineStyle")).First
+                    Simb = Track.Descendants("LineStyle").First
                     CurrentConfig.TrackStyle.ColorID = Simb.Element("Color").Value
                     CurrentConfig.TrackStyle.Weight = Simb.Element("Weight").Value
                     CurrentConfig.TrackStyle.Style = Simb.Element("Style").Value
-                    Font = CType((From LineStyle As XElement In Track.Descendants("Font")).First, XElement)
+                    Font = Track.Descendants("Font").First
                     CurrentConfig.TrackFont.Name = Font.Element("Name").Value
                     CurrentConfig.TrackFont.Height = Font.Element("Height").Value
                     CurrentConfig.TrackFont.Width = Font.Element("Width").Value
@@ -223,11 +223,11 @@ Public Class PlotSettings
                     CurrentConfig.LabelsEnabled = Label.Attribute("Enabled").Value
                 End If
                 If Label.HasElements Then
-                    Simb = (From LineStyle As XElement In Label.Descendants("LineStyle")).First
+                    Simb = Label.Descendants("LineStyle").First
                     CurrentConfig.LabelsStyle.ColorID = Simb.Element("Color").Value
                     CurrentConfig.LabelsStyle.Weight = Simb.Element("Weight").Value
                     CurrentConfig.LabelsStyle.Style = Simb.Element("Style").Value
-                    Font = CType((From LineStyle As XElement In Label.Descendants("Font")).First, XElement)
+                    Font = Label.Descendants("Font").First
                     CurrentConfig.LabelsFont.Name = Font.Element("Name").Value
                     CurrentConfig.LabelsFont.Height = Font.Element("Height").Value
                     CurrentConfig.LabelsFont.Width = Font.Element("Width").Value
@@ -275,7 +275,7 @@ Public Class PlotSettings
                 End If
                 ' Symbols have no Font element, so none is read here.
                 If Simbol.HasElements Then
-                    Simb = (From LineStyle As XElement In Simbol.Descendants("LineStyle")).First
+                    Simb = Simbol.Descendants("LineStyle").First
                     CurrentConfig.SimbolsStyle.ColorID = Simb.Element("Color").Value
                     CurrentConfig.SimbolsStyle.Weight = Simb.Element("Weight").Value
                     CurrentConfig.SimbolsStyle.Style = Simb.Element("Style").Value
@@ -324,13 +324,13 @@ Public Class PlotSettings
                     ' Each entry holds nine digits as RRRGGGBBB, so "255128000" gives R 255, G
                     ' 128, B 0. A shorter value, non-digits or a component above 255 throws, and
                     ' the load returns False.
-                    Dim apv As Integer = xColor.Value.Substring(0, 3)
-                    Dim azv As Integer = xColor.Value.Substring(3, 3)
-                    Dim amv As Integer = xColor.Value.Substring(6, 3)
+                    Dim Red As Integer = xColor.Value.Substring(0, 3)
+                    Dim Green As Integer = xColor.Value.Substring(3, 3)
+                    Dim Blue As Integer = xColor.Value.Substring(6, 3)
                     ' The index comes from the element name "IDnnn". ID017 sets entry 17, and an
                     ' index above 255 throws, which makes the load return False.
-                    Dim cor As Integer = xColor.Name.ToString.Substring(2, 3)
-                    ColorTable(cor) = Color.FromArgb(apv, azv, amv)
+                    Dim ColorIndex As Integer = xColor.Name.ToString.Substring(2, 3)
+                    ColorTable(ColorIndex) = Color.FromArgb(Red, Green, Blue)
                 Next
             Next
         Catch ex As Exception
