@@ -107,7 +107,6 @@ Public Class Grid
         Dim TmpSngl As Single
         Dim NoDataSngl As Single
         Dim tTmp As Integer
-        Dim tx As Double
         Dim fsDtm As FileStream
         Dim fInfo As FileInfo
         Dim byteLength As Long
@@ -116,8 +115,6 @@ Public Class Grid
         fInfo = New FileInfo(FileName)
         byteLength = fInfo.Length
         Dim typChk As String
-        Dim crVal As Integer = 0
-        Dim Perc As Int32 = 0
         LoadOk = False
         Dim dtmBinRead As BinaryReader
         dtmBinRead = New BinaryReader(fsDtm)
@@ -167,7 +164,6 @@ Public Class Grid
                     For xx = 0 To 81
                         TmpSngl = dtmBinRead.ReadSingle
                     Next
-                    'Stato di avanzamento
                     Try
                         ' PntAll and PntOk come from the header and are not recounted here. If a
                         ' read fails part way, LoadOk stays False and the rows read so far remain
@@ -183,9 +179,6 @@ Public Class Grid
                                     GridDtm(tr, tc) = TmpSngl
                                 End If
                             Next
-                            tx = Math.Floor((tr * CountCol + 480) / byteLength)
-                            Perc = CInt(tx)
-                            If Perc <> crVal Then crVal = Perc
                         Next
                         LoadOk = True
                     Catch ex As Exception
@@ -310,7 +303,6 @@ Public Class Grid
     ''' contribution of 4 triangles with the center of the quad as apex if there is a hole</remarks>
     Public Function GetPointElevation(RefPoint As Point3D) As Double
         ' The bounds checks are strict, so points lying on the outer edge return NaN.
-        Dim ElTmp As Double
         ' Cerca la posizione del punto e interpola nella posizione stessa, assumendo il centro del quadrato come punto in cui è calcolata la figura
         Dim TriEl(4) As Point3D
         ' Elabora la quota del punto cercato, senza possibilità di errore
