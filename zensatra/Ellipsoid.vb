@@ -54,18 +54,18 @@ Public Class Ellipsoid
     ''' </summary>
     ''' <param name="EpsgId">Integer, numeric code of the EPSG Id.</param>
     Public Sub New(EpsgId As Integer)
-        Dim ii, rr As Integer
-        Dim blTmp(0) As Ellipsoid
-        ii = EPSGellipsoids.PopulateArray(blTmp)
+        Dim LastIndex, i As Integer
+        Dim EllipsList(0) As Ellipsoid
+        LastIndex = EPSGellipsoids.PopulateArray(EllipsList)
         ' 9999 marks "no match found"; a successful lookup overwrites it before the check below.
         Me.EID = 9999
-        For rr = 0 To ii
-            If EpsgId = blTmp(rr).ID Then
-                EID = blTmp(rr).ID
-                EInvFlattening = blTmp(rr).InvFlattening
-                EName = blTmp(rr).Name
-                ESemiMayorAxis = blTmp(rr).SemiMayorAxis
-                EUnits = blTmp(rr).Unit
+        For i = 0 To LastIndex
+            If EpsgId = EllipsList(i).ID Then
+                EID = EllipsList(i).ID
+                EInvFlattening = EllipsList(i).InvFlattening
+                EName = EllipsList(i).Name
+                ESemiMayorAxis = EllipsList(i).SemiMayorAxis
+                EUnits = EllipsList(i).Unit
                 Exit For
             End If
         Next
